@@ -1,0 +1,6 @@
+''' <summary>
+''' The class declares no members.
+''' </summary>
+Public Class API
+
+End Class

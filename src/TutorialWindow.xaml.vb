@@ -1,0 +1,16 @@
+''' <summary>
+''' Window hosting one Tutorial, built for the section named at construction.
+''' </summary>
+Public Class TutorialWindow
+    ''' <summary>
+    ''' The section name goes to Tutorial unchecked; ContentControlOverlayContent exists only after
+    ''' InitializeComponent.
+    ''' </summary>
+    Public Sub New(ByVal TutorialSectionName As String)
+        ' This call is required by the designer.
+        InitializeComponent()
+
+        ' Add any initialization after the InitializeComponent() call.
+        ContentControlOverlayContent.Content = New Tutorial(TutorialSectionName, False)
+    End Sub
+End Class

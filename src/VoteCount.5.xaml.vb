@@ -1,0 +1,4 @@
+Partial Public Class VoteCount
+    Inherits System.Windows.Window
+
+End Class
