@@ -14,7 +14,7 @@ Partial Public Class VoteCountAnyRatio
 
     Public CurrentCustomSlideObject As CustomSlideTemplate
 
-    Public FinalResultsScreenObject As FinalResults
+    Public FinalResultsScreenObject As FinalResultsAnyRatio
 
 
     Public Event VoteDisplayed As VoteDisplayedEventHandler
@@ -24,20 +24,6 @@ Partial Public Class VoteCountAnyRatio
 
     Public Event HiddenSlideContentShown As HiddenSlideContentShownEventHandler
 
-    Friend WithEvents ButtonFullLeaderboard As Button
-    Friend WithEvents ButtonPreviousRound As Button
-    Friend WithEvents TextBoxRound As TextBox
-    Friend WithEvents ButtonNextRound As Button
-    Friend WithEvents TextBlockPresentationTitle As TextBlock
-    Friend WithEvents ComboBoxPresentationTitle As ComboBox
-    Friend WithEvents ButtonPreviousMatch As Button
-    Friend WithEvents ButtonNextMatch As Button
-    Friend WithEvents GridVotes As Grid
-    Friend WithEvents ColumnDefinitionGridVotesPlayerImage As ColumnDefinition
-    Friend WithEvents Viewbox0VoteTitle As Viewbox
-    Friend WithEvents ButtonContinuePresentation As Button
-    Friend WithEvents TextBlockContinuePresentationText As TextBlock
-    Friend WithEvents ButtonFinalResultsContinue As Button
 
 #End Region
 

@@ -488,6 +488,10 @@ Partial Public Class VoteCountAnyRatio
                         ' only row 0 (the heading row holding the XAML "0" controls) is left.
                         GridVotes.RowDefinitions.RemoveAt(1)
                     Next
+                    ' The controls built for the previous presentation's rows go with them
+                    For Each OldRowControl As UIElement In GridVotes.Children.OfType(Of UIElement).Where(Function(c) Grid.GetRow(c) > 0).ToList()
+                        GridVotes.Children.Remove(OldRowControl)
+                    Next
 
                     ' Create Row Definitions Based On Number Of Votes
                     For i As Integer = 1 To MaxVoteGetters - 1

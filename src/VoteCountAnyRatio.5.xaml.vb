@@ -15,10 +15,8 @@ Imports System.Security.Permissions
 
 Imports System.Windows
 Imports System.Windows.Media
-Imports PelveTec.ApplicationCommandsVoteCount
 Imports System.Windows.Markup
 Imports MigraDoc.DocumentObjectModel.Shapes.Charts
-Imports PelveTec.CommandLine
 Imports MigraDoc.DocumentObjectModel.Fields
 Imports System.Windows.Xps.Packaging
 Imports System.Windows.Xps
@@ -35,7 +33,6 @@ Imports System.Windows.Controls
 Imports System.Net.Mail
 Imports System.Windows.Markup.XamlReader
 Imports System.Net.Mime.MediaTypeNames
-Imports PelveTec.AddOrDeleteDataDuringPresentationWindow
 
 Imports System.Windows.Documents
 
