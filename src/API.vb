@@ -173,6 +173,26 @@ Public Class API
     End Function
 
     ''' <summary>
+    ''' A client on the API's host, for the relative addresses "api/login" and the like.
+    ''' </summary>
+    Public Function Request() As HttpClient
+        Dim client As New HttpClient With {.BaseAddress = New Uri(New Uri(APIURL), "/")}
+        client.DefaultRequestHeaders.Accept.Add(New Headers.MediaTypeWithQualityHeaderValue("application/json"))
+        Return client
+    End Function
+
+    ''' <summary>
+    ''' As Request, carrying the Bearer token of the signed-in user.
+    ''' </summary>
+    Public Function GetRequest() As HttpClient
+        Dim client As HttpClient = Request()
+        If String.IsNullOrWhiteSpace(BearerToken) = False Then
+            client.DefaultRequestHeaders.Authorization = New Headers.AuthenticationHeaderValue("Bearer", BearerToken)
+        End If
+        Return client
+    End Function
+
+    ''' <summary>
     ''' SendRequest reads this on every call to build the Bearer header.
     ''' </summary>
     Public Property Token As String

@@ -810,8 +810,8 @@ Public Class DatabaseControllerCustomSlides
 			DBCon.Open()
 			DBCmd.CommandText = Query
 			Dim Iterator As Integer = 1
-			For Each InputString In InputList
-				DBCmd.Parameters.Add(New SQLiteParameter("@input" & Iterator, InputString))
+			For Each InputItem In InputList
+				DBCmd.Parameters.Add(New SQLiteParameter("@input" & Iterator, InputItem))
 				Iterator += 1
 			Next
 			QueryResult = DBCmd.ExecuteNonQuery()
@@ -844,8 +844,8 @@ Public Class DatabaseControllerCustomSlides
 			DBCon.Open()
 			DBCmd.CommandText = Query
 			Dim Iterator As Integer = 1
-			For Each InputString In InputList
-				DBCmd.Parameters.Add(New SQLiteParameter("@input" & Iterator, InputString))
+			For Each InputItem In InputList
+				DBCmd.Parameters.Add(New SQLiteParameter("@input" & Iterator, InputItem))
 				Iterator += 1
 			Next
 			QueryResult = DBCmd.ExecuteNonQuery()

@@ -1183,7 +1183,8 @@ Public Class VoteClass
                     Next
             End Select
 
-            Dim pdfRenderer As New PdfDocumentRenderer(False, PdfSharp.Pdf.PdfFontEmbedding.Default)
+            PdfSharp.Fonts.GlobalFontSettings.UseWindowsFontsUnderWindows = True
+            Dim pdfRenderer As New PdfDocumentRenderer()
             pdfRenderer.Document = Document
             pdfRenderer.RenderDocument()
             pdfRenderer.PdfDocument.Save(SaveLocation)
