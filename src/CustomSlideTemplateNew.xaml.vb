@@ -12,6 +12,7 @@ Public Class CustomSlideTemplateNew
     Private SlideTitle As String = ""
     Dim GlobalImageElements As List(Of Dictionary(Of String, String)) = New List(Of Dictionary(Of String, String))
     Dim GlobalTextElements As List(Of Dictionary(Of String, String)) = New List(Of Dictionary(Of String, String))
+    Private ManualElements As New List(Of UIElement)
 
     Public Sub New()
         InitializeComponent()
@@ -39,6 +40,7 @@ Public Class CustomSlideTemplateNew
             TextBlock.TextWrapping = TextWrapping.Wrap
             TextBlock.Text = TextItem
             TextBlock.FontFamily = New FontFamily(Controller.Preferences().FontVotes)
+            ManualElements.Add(TextBlock)
         Next
 
         For Each ImageItem As String In ImageElements
@@ -51,6 +53,7 @@ Public Class CustomSlideTemplateNew
                 End If
                 Dim bmImage As Imaging.BitmapImage = Controller.LoadImageIntoCache(ImageItem, 1200)
                 Image.Source = bmImage
+                ManualElements.Add(Image)
             End If
         Next
 
@@ -168,6 +171,12 @@ Public Class CustomSlideTemplateNew
     End Sub
 
     Private Sub PutElementsOnSlide()
+        ' Elements supplied directly have no stored position, so they are stacked from the top.
+        Dim StackPanelElements As New StackPanel
+        For Each Element In ManualElements
+            StackPanelElements.Children.Add(Element)
+        Next
+        CanvasContent.Children.Add(StackPanelElements)
     End Sub
 
     Public Sub ShowSlide()

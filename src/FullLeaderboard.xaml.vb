@@ -13,64 +13,6 @@ Partial Public Class FullLeaderboard2
     ''' Paged leaderboard view. StartingIndex is the offset of the first of the ten shown entries,
     ''' and OrderBy is "Votes", "Name" or "Club".
     ''' </summary>
-    Friend WithEvents UserControlFullLeaderboard As Global.PelveTec.FullLeaderboard2
-    Friend WithEvents GridFullLeaderboardWrapper As Global.System.Windows.Controls.Grid
-    Friend WithEvents ColumnDefinitionClubLogoImage As Global.System.Windows.Controls.ColumnDefinition
-    Friend WithEvents ColumnDefinitionPlayerImage As Global.System.Windows.Controls.ColumnDefinition
-    ''' <summary>
-    ''' Each column holds ten row slots, one per entry on a page; the suffix 0 to 9 is the row
-    ''' position.
-    ''' </summary>
-    Friend WithEvents TextBlockFullLeaderboardPlayerOrder0 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerOrder1 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerOrder2 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerOrder3 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerOrder4 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerOrder5 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerOrder6 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerOrder7 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerOrder8 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerOrder9 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents ImageFullLeaderboardClubLogo0 As Global.System.Windows.Controls.Image
-    Friend WithEvents ImageFullLeaderboardClubLogo1 As Global.System.Windows.Controls.Image
-    Friend WithEvents ImageFullLeaderboardClubLogo2 As Global.System.Windows.Controls.Image
-    Friend WithEvents ImageFullLeaderboardClubLogo3 As Global.System.Windows.Controls.Image
-    Friend WithEvents ImageFullLeaderboardClubLogo4 As Global.System.Windows.Controls.Image
-    Friend WithEvents ImageFullLeaderboardClubLogo5 As Global.System.Windows.Controls.Image
-    Friend WithEvents ImageFullLeaderboardClubLogo6 As Global.System.Windows.Controls.Image
-    Friend WithEvents ImageFullLeaderboardClubLogo7 As Global.System.Windows.Controls.Image
-    Friend WithEvents ImageFullLeaderboardClubLogo8 As Global.System.Windows.Controls.Image
-    Friend WithEvents ImageFullLeaderboardClubLogo9 As Global.System.Windows.Controls.Image
-    Friend WithEvents TextBlockFullLeaderboardTeamName0 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardTeamName1 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardTeamName2 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardTeamName3 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardTeamName4 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardTeamName5 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardTeamName6 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardTeamName7 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardTeamName8 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardTeamName9 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerImage0 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerImage1 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerImage2 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerImage3 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerImage4 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerImage5 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerImage6 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerImage7 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerImage8 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerImage9 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerName0 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerName1 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerName2 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerName3 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerName4 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerName5 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerName6 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerName7 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerName8 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlockFullLeaderboardPlayerName9 As Global.System.Windows.Controls.TextBlock
 
     Private Sub HyperlinkFullLeaderboardNext_Click(sender As Object, e As RoutedEventArgs) Handles HyperlinkFullLeaderboardNext.Click
 

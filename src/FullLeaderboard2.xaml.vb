@@ -41,9 +41,6 @@ Partial Public Class FullLeaderboard2
     'Holds the list of clubs
     Private ClubList As New List(Of String)
 
-    Friend WithEvents TextBlockFullLeaderboardTeamDesc As TextBlock
-    Friend WithEvents TextBlockOrderByClub As TextBlock
-    Friend WithEvents HyperlinkOrderByClub As Hyperlink
 
     'Initialises the control.
     Public Sub New()

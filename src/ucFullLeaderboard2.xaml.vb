@@ -6,6 +6,5 @@ Imports System.Windows.Controls
 Partial Public Class FullLeaderboard2
     Inherits System.Windows.Controls.UserControl
 
-    Private _contentLoaded As Boolean
 
 End Class
