@@ -5,15 +5,11 @@ Partial Public Class VoteCountAnyRatio
 
     Private Sub LoadCurrentMatchVotes()
         'Sub to load the current match of the current round into the vote rows, or show it when it is a custom slide
-        CurrentVoteVisible = 0
+        ClearVoteNames()
         CurrentVoteGetters = 0
         CurrentRevealIndex = 0
         CurrentMatchVotes = New Dictionary(Of String, Double)
         TotalMatchesInRound = RoundVotes.Count
-        If CurrentMatch >= RoundVotes.Count Then Exit Sub
-
-        CurrentMatchName = RoundVotes.Keys(CurrentMatch)
-        TextBlockMatchHeading.Text = "Match " & CurrentMatch + 1 & " of " & TotalMatchesInRound
 
         'One marker per match of the round, the current one filled; clicking one loads that match
         GridMatchMarkers.Children.Clear()
@@ -31,6 +27,13 @@ Partial Public Class VoteCountAnyRatio
             AddHandler ImageMatchMarker.MouseLeftButtonUp, AddressOf ImageMatchMarker_Click
             GridMatchMarkers.Children.Add(ImageMatchMarker)
         Next
+        'A round without matches leaves the rows empty (TextBoxRound_TextChanged says so)
+        If CurrentMatch >= TotalMatchesInRound Then Exit Sub
+
+        CurrentMatchName = RoundVotes.Keys(CurrentMatch)
+        TextBlockMatchHeading.Text = "Match " & CurrentMatch + 1 & " of " & TotalMatchesInRound
+        ButtonPreviousMatch.IsEnabled = CurrentMatch > 0
+        ButtonNextMatch.IsEnabled = CurrentMatch < TotalMatchesInRound - 1
 
         If CurrentMatchName.StartsWith("SVC Custom Slide|") Then
             'Custom slide: no votes to reveal, so the next Continue moves on (CurrentVoteVisible -1)
@@ -41,7 +44,10 @@ Partial Public Class VoteCountAnyRatio
             CustomSlideActive = True
             CurrentVoteVisible = -1
             TextBlockMatchName.Text = CurrentCustomSlideObject.GetSlideTitle
+            'A full screen slide takes the header's row too; the next match or InitialisePresentation gives it back
+            If Boolean.Parse(Controller.DatabaseCustomSlides.GetCustomSlideBySlideID(CurrentCustomSlideID, True)("FullScreen")) Then RowDefinitionHeader.Height = New GridLength(0)
         Else
+            RowDefinitionHeader.Height = New GridLength(0.6, GridUnitType.Star)
             CurrentMatchVotes = RoundVotes.Values(CurrentMatch)
             CurrentVoteGetters = CurrentMatchVotes.Count
             TextBlockMatchName.Text = CurrentMatchName
@@ -140,6 +146,8 @@ Partial Public Class VoteCountAnyRatio
         Dim TopPlayers As List(Of KeyValuePair(Of String, Double)) = Leaderboard.OrderByDescending(Function(Player) Player.Value).ToList()
         If PlayerImageList.Count > 0 And Controller.Preferences.PlayerImagesLeaderboards Then
             ColumnDefinitionLeaderboardPlayerImage.Width = New GridLength(0.2, GridUnitType.Star)
+        Else
+            ColumnDefinitionLeaderboardPlayerImage.Width = New GridLength(0)
         End If
 
         For Position As Integer = 1 To 5
@@ -179,10 +187,9 @@ Partial Public Class VoteCountAnyRatio
         For Position As Integer = 1 To 5
             Dim TextBlockName As TextBlock = FindName("TextBlockLeaderboardPlayerName" & Position)
             Dim TextBlockTotal As TextBlock = FindName("TextBlockLeaderboardPlayerTotal" & Position)
-            If TextBlockName.Text = PlayerName And PlayerName <> "" Then
+            If TextBlockName.Text = PlayerName Then
                 TextBlockName.FontWeight = FontWeights.Bold
                 TextBlockTotal.FontWeight = FontWeights.Bold
-                AnimateControl(TextBlockTotal, FrameworkElement.OpacityProperty, 400, 0, 1)
             Else
                 TextBlockName.FontWeight = FontWeights.Normal
                 TextBlockTotal.FontWeight = FontWeights.Normal
@@ -197,7 +204,7 @@ Partial Public Class VoteCountAnyRatio
                 DisableAutoRun()
             End If
             If FullLeaderboardActive = False Then
-                FullLeaderboardContent = New FullLeaderboard2(Leaderboard, PlayerTeamList, ClubLogoImageList, Votes.GetIneligiblePlayersList(), FinalResultsScreenActive And Controller.Preferences.FinalResultsHideIneligibleOnFullLeaderboard, True)
+                FullLeaderboardContent = New FullLeaderboard2(Leaderboard, PlayerTeamList, ClubLogoImageList, Votes.GetIneligiblePlayersList(), Controller.Preferences.FinalResultsHideIneligibleOnFullLeaderboard, True)
                 ContentControlFullLeaderboard.Content = FullLeaderboardContent
                 DockPanelFullLeaderboard.Visibility = Visibility.Visible
                 FullLeaderboardActive = True
