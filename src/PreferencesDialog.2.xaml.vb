@@ -252,6 +252,7 @@ Partial Public Class PreferencesDialog
             ' The flag is cleared only after a successful save. If any step throws, it keeps its
             ' previous value.
             PrefChanged = False
+            TextBlockSaveResult.Text = "Preferences Saved"
 
         Catch ex As Exception
             Me.Controller.LogEvent("PreferencesDialog - Save Preferences", ex.Message)

@@ -21,6 +21,7 @@ Partial Public Class PreferencesDialog
         ' hides the round panel. In that case the round text box is left as it was.
         If Controller.Preferences().AutoHideTotalsRound > 0 Then
             CheckBoxAutoHideTotals.IsChecked = True
+            WrapPanelAutoHideTotalsRound.Visibility = Visibility.Visible
             TextBoxAutoHideTotalsRound.Text = Controller.Preferences().AutoHideTotalsRound
         Else
             CheckBoxAutoHideTotals.IsChecked = False
@@ -188,7 +189,7 @@ Partial Public Class PreferencesDialog
     Private Sub RectangleBackgroundColor1_MouseLeftButtonUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles RectangleBackgroundColour1.MouseLeftButtonUp
         Dim ColorDialogControl As New Forms.ColorDialog With {
             .FullOpen = True,
-            .Color = Drawing.ColorTranslator.FromHtml(TextBoxBackgroundColour1.Text)
+            .Color = System.Drawing.ColorTranslator.FromHtml(TextBoxBackgroundColour1.Text)
         }
         ' The dialog result is not checked. On Cancel, Color keeps its starting value, so the box
         ' is rewritten with that same colour in upper-case hex.
@@ -206,7 +207,7 @@ Partial Public Class PreferencesDialog
     Private Sub RectangleBackgroundColor2_MouseLeftButtonUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles RectangleBackgroundColour2.MouseLeftButtonUp
         Dim ColorDialogControl As New Forms.ColorDialog With {
             .FullOpen = True,
-            .Color = Drawing.ColorTranslator.FromHtml(TextBoxBackgroundColour2.Text)
+            .Color = System.Drawing.ColorTranslator.FromHtml(TextBoxBackgroundColour2.Text)
         }
         ColorDialogControl.ShowDialog()
         Dim HexString = ColorDialogControl.Color.ToArgb().ToString("X")

@@ -273,11 +273,41 @@ Partial Public Class PreferencesDialog
         TextBlockSaveResult.Text = "Preferences Reset To Defaults"
     End Sub
 
+    Private Sub ButtonSave_Click(sender As Object, e As RoutedEventArgs) Handles ButtonSave.Click
+        SavePreferences()
+    End Sub
+
+    ''' <summary>
+    ''' Puts the stored preferences back into the controls, dropping any unsaved edits.
+    ''' </summary>
+    Private Sub ButtonCancel_Click(sender As Object, e As RoutedEventArgs) Handles ButtonCancel.Click
+        LoadPreferences()
+    End Sub
+
     ''' <summary>
     ''' The change flag is set only once CurrentSettingsLoaded is true. Change handlers that fire
     ''' while values are first being put into the controls leave PrefChanged unchanged.
     ''' </summary>
-    Private Sub SetAsChanged()
+    Private Sub SetAsChanged() Handles CheckBoxShowInFullScreen.Click, CheckBoxHideButtons.Click, CheckBoxEnableAnimations.Click,
+            RadioButtonVotesBeforeRevealShow.Click, RadioButtonVotesBeforeRevealObscure.Click, RadioButtonVotesBeforeRevealHide.Click,
+            RadioButtonDisplayOrderAsc.Click, RadioButtonDisplayOrderDesc.Click, RadioButtonRevealOrderAsc.Click, RadioButtonRevealOrderDesc.Click,
+            TextBoxMaxPlayers.TextChanged, ComboBoxFontHeadings.SelectionChanged, ComboBoxFontVotes.SelectionChanged,
+            TextBoxOffsetLeft.TextChanged, TextBoxOffsetTop.TextChanged, TextBoxOffsetRight.TextChanged, TextBoxOffsetBottom.TextChanged,
+            CheckBoxStartOnLeaderboardMidPresentation.Click, TextBoxBackgroundColour1.TextChanged, TextBoxBackgroundColour2.TextChanged,
+            CheckBoxUseGradient.Click, RadioButtonTextColourBlack.Click, RadioButtonTextColourWhite.Click,
+            SliderBackgroundOpacity.ValueChanged, CheckBoxOpacityOnSlideBackgrounds.Click,
+            RadioButtonHeaderImageLogo.Click, RadioButtonHeaderImageSponsor.Click, RadioButtonHeaderImageNone.Click,
+            CheckBoxBottomImageLogo.Click, CheckBoxBottomImageSponsor.Click, RadioButtonImageBarSizeLarge.Click, RadioButtonImageBarSizeSmall.Click,
+            CheckBoxRandomImageOrderBackground.Click, CheckBoxRandomImageOrderSponsor.Click,
+            CheckBoxPlayerImagesMatchVotes.Click, CheckBoxPlayerImagesLeaderboards.Click, CheckBoxPlayerImagesFinalResults.Click,
+            CheckBoxClubLogoMatchVotes.Click, CheckBoxClubLogoLeaderboards.Click, CheckBoxClubLogoFinalResults.Click, CheckBoxMediaAutoPlay.Click,
+            RadioButtonFinalResultsPlayersToShow1.Click, RadioButtonFinalResultsPlayersToShow2.Click, RadioButtonFinalResultsPlayersToShow3.Click,
+            RadioButtonFinalResultsPlayersToShow5.Click, RadioButtonFinalResultsPlayersToShowAll.Click, RadioButtonFinalResultsPlayersToShowSkip.Click,
+            CheckBoxFinalResultsMultiScreen.Click, CheckBoxFinalResultsTitleBeforeReveal.Click, CheckBoxFinalResultsHideIneligibleOnFullLeaderboard.Click,
+            CheckBoxFinalResultsWhenHidden.Click, CheckBoxAutoHideTotals.Click, TextBoxAutoHideTotalsRound.TextChanged,
+            RadioButtonHideLeaderboardAlways.Click, RadioButtonHideLeaderboardTotalsHidden.Click, RadioButtonHideLeaderboardNever.Click,
+            CheckBoxAutoRunStartOnLoad.Click, CheckBoxAutoRunPauseOnFinalResults.Click, CheckBoxAutoRunPauseOnCustomSlide.Click,
+            CheckBoxAutoRunPauseOnNextPresentation.Click, TextBoxAutoRunInterval.TextChanged, CheckBoxPresenterControlsShowVotePreviews.Click
         If CurrentSettingsLoaded Then
             PrefChanged = True
         End If
