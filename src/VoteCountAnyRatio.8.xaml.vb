@@ -233,12 +233,8 @@ Partial Public Class VoteCountAnyRatio
 
     Private Sub LoadResultsScreen()
         'Sub to show the final results over the presentation after the last vote of the last round
-        If FullLeaderboardActive Then
-            ButtonFullLeaderboard.RaiseEvent(New RoutedEventArgs(Primitives.ButtonBase.ClickEvent))
-        End If
-
         Dim BackgroundImage As String = ""
-        If BackgroundImageLocationList.Count > ScheduleIndex AndAlso BackgroundImageLocationList(ScheduleIndex).Count > 0 Then
+        If BackgroundImageLocationList(ScheduleIndex).Count > 0 Then
             BackgroundImage = BackgroundImageLocationList(ScheduleIndex)(0)
         End If
         'Ineligible players take no place in the results, which are read highest total first
