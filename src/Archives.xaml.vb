@@ -275,7 +275,7 @@ Public Class Archives
                 Dim fulllead As New FullLeaderboard2(Votes.CalculateLeaderboard(True, True, -1, -1), Votes.GetPlayerTeams, New Dictionary(Of String, String), New List(Of String), False, False)
                 d.Width = 600
                 d.Height = 400
-                d.Title = SelectedArchiveVoteFiles(0) & " Leaderboard"
+                d.DTitle = SelectedArchiveVoteFiles(0) & " Leaderboard"
                 cc.Content = fulllead
                 d.Content = cc
                 d.ShowDialog()
@@ -310,10 +310,10 @@ Public Class Archives
     End Sub
 
     ''' <summary>
-    ''' One handler serves all three export items. The menu Header ("Players", "Leaderboard" or "All
-    ''' Votes") is passed as the export kind and is also the last part of the name. For example,
-    ''' group "2023", file "Final" and Players gives "2023 - Final - Players". Renaming a Header in
-    ''' the XAML changes what is passed.
+    ''' One handler serves all three export items. The menu Header ("Players with Votes", "Full
+    ''' Leaderboard" or "All Votes") is passed as ExportData's report name and is also the last part
+    ''' of the name. For example, group "2023", file "Final" and All Votes gives "2023 - Final - All
+    ''' Votes". Renaming a Header in the XAML changes what is passed.
     ''' </summary>
     Private Sub MenuItemExportLeaderboard_Click(sender As Object, e As RoutedEventArgs) Handles MenuItemExportPlayers.Click, MenuItemExportLeaderboard.Click, MenuItemExportAllVotes.Click
         If SelectedArchiveVoteFiles.Count > 0 And Not String.IsNullOrWhiteSpace(SelectedArchive) Then

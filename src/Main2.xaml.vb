@@ -129,4 +129,55 @@ Partial Public Class Main2
 	End Sub
 #End Region
 
+#Region " Vote Files "
+	''' <summary>
+	''' The list is read again each time it opens, so files restored or added since are offered.
+	''' </summary>
+	Private Sub ComboBoxVoteFile_DropDownOpened(sender As Object, e As EventArgs) Handles ComboBoxVoteFile.DropDownOpened
+		Dim Selected As Object = ComboBoxVoteFile.SelectedItem
+		ComboBoxVoteFile.ItemsSource = Controller.VoteFileList()
+		ComboBoxVoteFile.SelectedItem = Selected
+	End Sub
+
+	''' <summary>
+	''' The picked vote file while the project still holds it (the folder may have changed), else "".
+	''' </summary>
+	Private Function SelectedVoteFile() As String
+		If ComboBoxVoteFile.SelectedItem IsNot Nothing AndAlso Controller.VoteFileList().Contains(ComboBoxVoteFile.SelectedItem) Then Return ComboBoxVoteFile.SelectedItem
+		MessageBox.Show("Please select a vote file first.", "Message")
+		Return ""
+	End Function
+
+	''' <summary>
+	''' The vote-file windows read and write under the project folder, so one must be chosen first.
+	''' </summary>
+	Private Sub ShowVoteFileWindow(CreateWindow As Func(Of Window))
+		If Controller.Preferences.ProjectFolder = "" Then
+			MessageBox.Show("Please choose a project folder first.", "Project Folder")
+			Return
+		End If
+		Dim VoteFileWindow As Window = CreateWindow()
+		VoteFileWindow.Owner = Me
+		VoteFileWindow.ShowDialog()
+	End Sub
+
+	Private Sub ButtonModifyPlayerList_Click(sender As Object, e As RoutedEventArgs) Handles ButtonModifyPlayerList.Click
+		Dim VoteFile As String = SelectedVoteFile()
+		If VoteFile <> "" Then ShowVoteFileWindow(Function() New ModifyPlayerList With {.VoteFile = VoteFile})
+	End Sub
+
+	Private Sub ButtonEditFixture_Click(sender As Object, e As RoutedEventArgs) Handles ButtonEditFixture.Click
+		Dim VoteFile As String = SelectedVoteFile()
+		If VoteFile <> "" Then ShowVoteFileWindow(Function() New EditFixture(VoteFile))
+	End Sub
+
+	Private Sub ButtonVoteTemplates_Click(sender As Object, e As RoutedEventArgs) Handles ButtonVoteTemplates.Click
+		ShowVoteFileWindow(Function() New VoteTemplates)
+	End Sub
+
+	Private Sub ButtonRestoreBackup_Click(sender As Object, e As RoutedEventArgs) Handles ButtonRestoreBackup.Click
+		ShowVoteFileWindow(Function() New RestoreBackup)
+	End Sub
+#End Region
+
 End Class

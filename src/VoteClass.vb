@@ -119,7 +119,7 @@ Public Class VoteClass
                             ElseIf PlayerDetail.Count = 2 Then 'Assume player to team 1:1 relationship with no ineligible from leaderboard set
                                 ' A row with a blank name is dropped even when it has a team.
                                 If Not String.IsNullOrWhiteSpace(PlayerDetail(0)) And Not String.IsNullOrWhiteSpace(PlayerDetail(1)) Then
-                                    If Not PlayerTeams.ContainsKey(PlayerDetail(0)) Then
+                                    If Not PlayerTeams.ContainsKey(PlayerDetail(0).Trim) Then
                                         PlayerTeams.Add(PlayerDetail(0).Trim, PlayerDetail(1).Trim)
                                         If Not TeamList.Contains(PlayerDetail(1).Trim) Then
                                             TeamList.Add(PlayerDetail(1).Trim)
@@ -141,7 +141,7 @@ Public Class VoteClass
                             ElseIf PlayerDetail.Count = 4 Then '1:1 relationship player to team with ineligible from leaderboard set
                                 'Assume player to team 1:1 relationship
                                 If Not String.IsNullOrWhiteSpace(PlayerDetail(0)) And Not String.IsNullOrWhiteSpace(PlayerDetail(1)) Then
-                                    If Not PlayerTeams.ContainsKey(PlayerDetail(0)) Then
+                                    If Not PlayerTeams.ContainsKey(PlayerDetail(0).Trim) Then
                                         PlayerTeams.Add(PlayerDetail(0).Trim, PlayerDetail(1).Trim)
                                         If Not TeamList.Contains(PlayerDetail(1).Trim) Then
                                             TeamList.Add(PlayerDetail(1).Trim)
@@ -183,13 +183,13 @@ Public Class VoteClass
                 End If
                 For Each l In ResultLineCheck
                     intCount += 1
-                    If Not String.IsNullOrWhiteSpace(l) Then 'Ignore lines with no entries i.e. without a number and comma
+                    If Not String.IsNullOrWhiteSpace(l.Replace(",", "")) Then 'Ignore lines with no entries i.e. without a number and comma
                         'Get rid of trailing blank elements at the end of the string if they exist
-                        Do Until l.Trim(" ").Substring(l.Count - 1) <> ","
+                        Do Until l.Trim(" ").Substring(l.Trim(" ").Count - 1) <> ","
                             ' Each pass removes one trailing comma. This keeps empty columns at
                             ' the end of a row from counting toward the player/vote pairs checked
                             ' below.
-                            l = l.Trim(" ").Substring(0, l.Count - 1)
+                            l = l.Trim(" ").Substring(0, l.Trim(" ").Count - 1)
                         Loop
                         Dim flagCheck As Boolean = False
                         ' The length check stops Substring(0, 2) from running on a one-character
@@ -305,7 +305,7 @@ Public Class VoteClass
                 Else
                     Dim ed As New Dialog
                     ed.Heading = "The following errors were found."
-                    ed.Title = "Validate Results File"
+                    ed.DTitle = "Validate Results File"
                     ed.Message = ErrorMessages
                     ed.ShowDialog()
 
