@@ -74,8 +74,6 @@ Partial Public Class VoteCountMultiViewbox
     Private TimerVoteAnimateClear As New DispatcherTimer
     Public Leaderboard As New Dictionary(Of String, Double)
 
-    Friend WithEvents TextBlockPresentationTitle As TextBlock
-    Friend WithEvents ComboBoxPresentationTitle As ComboBox
 
     Public Sub New(NewSchedule As List(Of Dictionary(Of String, String)))
         InitializeComponent()

@@ -15,55 +15,6 @@ Imports System.Data.SQLite
 Partial Public Class VoteCountMultiViewbox
     Inherits System.Windows.Window
 
-    Friend WithEvents WindowVoteCount As VoteCountMultiViewbox
-
-    Friend WithEvents GridWrapper As System.Windows.Controls.Grid
-
-    Friend WithEvents RowDefinitionHeader As System.Windows.Controls.RowDefinition
-
-    Friend WithEvents RowDefinitionLeaderboardExtension As System.Windows.Controls.RowDefinition
-
-    Friend WithEvents RowDefinitionSponsorBar As System.Windows.Controls.RowDefinition
-
-    Friend WithEvents BorderLeaderboard As System.Windows.Controls.Border
-
-    Friend WithEvents BorderLeaderboardGradient0 As System.Windows.Media.GradientStop
-
-    Friend WithEvents BorderLeaderboardGradient1 As System.Windows.Media.GradientStop
-
-    Friend WithEvents ColumnDefinitionLeaderboardTeamName As System.Windows.Controls.ColumnDefinition
-
-    Friend WithEvents ColumnDefinitionLeaderboardPlayerImage As System.Windows.Controls.ColumnDefinition
-
-    Friend WithEvents TextBlockLeaderboardHeading As System.Windows.Controls.TextBlock
-
-    Friend WithEvents TextBlockLeaderboardPlayerName1 As System.Windows.Controls.TextBlock
-
-    Friend WithEvents TextBlockLeaderboardPlayerName2 As System.Windows.Controls.TextBlock
-
-    Friend WithEvents TextBlockLeaderboardPlayerName3 As System.Windows.Controls.TextBlock
-
-    Friend WithEvents TextBlockLeaderboardPlayerName4 As System.Windows.Controls.TextBlock
-
-    Friend WithEvents TextBlockLeaderboardPlayerName5 As System.Windows.Controls.TextBlock
-
-    Friend WithEvents TextBlockLeaderboardPlayerTotal1 As System.Windows.Controls.TextBlock
-
-    Friend WithEvents TextBlockLeaderboardPlayerTotal2 As System.Windows.Controls.TextBlock
-
-    Friend WithEvents TextBlockLeaderboardPlayerTotal3 As System.Windows.Controls.TextBlock
-
-    Friend WithEvents TextBlockLeaderboardPlayerTotal4 As System.Windows.Controls.TextBlock
-
-    Friend WithEvents TextBlockLeaderboardPlayerTotal5 As System.Windows.Controls.TextBlock
-
-    Friend WithEvents ImageLeaderboardPlayerPicture1 As System.Windows.Controls.Image
-
-    Friend WithEvents ImageLeaderboardPlayerPicture2 As System.Windows.Controls.Image
-
-    Friend WithEvents ImageLeaderboardPlayerPicture3 As System.Windows.Controls.Image
-
-    Friend WithEvents ImageLeaderboardPlayerPicture4 As System.Windows.Controls.Image
 
 #Region "Automatic Presentation Running (AutoRun)"
     Public Sub EnableAutoRun(SkipFirstInterval As Boolean, Optional IsCarousel As Boolean = False)
@@ -298,7 +249,7 @@ Partial Public Class VoteCountMultiViewbox
                 ViewboxMatchHeading.Visibility = Visibility.Visible
                 TextBoxRound.Background = Brushes.White
                 TextBoxRound.BorderThickness = New Thickness(1)
-                TextBoxRound.Foreground = New SolidColorBrush(Colors.Black)
+                TextBoxRound.Foreground = New SolidColorBrush(Media.Colors.Black)
                 ButtonContinuePresentation.Visibility = Visibility.Visible
                 ButtonFullLeaderboard.Visibility = Visibility.Visible
 
@@ -309,7 +260,7 @@ Partial Public Class VoteCountMultiViewbox
                     ViewboxCloseFullLeaderboard.Visibility = Visibility.Visible
                 End If
                 FullLeaderboardContent.ShowButtons()
-                TextBoxRound.Foreground = New SolidColorBrush(Colors.Black)
+                TextBoxRound.Foreground = New SolidColorBrush(Media.Colors.Black)
                 TextBoxRound.Background = Brushes.White
                 TextBoxRound.BorderThickness = New Thickness(1)
 

@@ -49,11 +49,11 @@ Partial Public Class VoteCountMultiViewbox
                 Timer.Interval = TimeSpan.FromMilliseconds(1000)
 
                 AddHandler Timer.Tick, AddressOf TimerTick_Changed
-                AddHandler TimerHideCursor.Tick, AddressOf TimerTickHide_Changed
-                AddHandler TimerDisableKeyPress.Tick, AddressOf TimerDisableKeyPress_Changed
-                AddHandler TimerPauseOnFinalResults.Tick, AddressOf TimerPauseOnFinalResults_Changed
-                AddHandler TimerVoteAnimate.Tick, AddressOf TimerVoteAnimate_Changed
-                AddHandler TimerAutoRun.Tick, AddressOf TimerAutoRun_Changed
+                AddHandler TimerHideCursor.Tick, AddressOf HideCursor
+                AddHandler TimerDisableKeyPress.Tick, AddressOf DisableKeyPress
+                AddHandler TimerPauseOnFinalResults.Tick, AddressOf PauseOnFinalResults
+                AddHandler TimerVoteAnimate.Tick, AddressOf VoteBlockerClose
+                AddHandler TimerAutoRun.Tick, AddressOf DoAutoRun
 
                 TimerHideCursor.Interval = TimeSpan.FromMilliseconds(1000)
                 TimerDisableKeyPress.Interval = TimeSpan.FromMilliseconds(200)

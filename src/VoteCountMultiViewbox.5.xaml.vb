@@ -6,7 +6,6 @@ Imports MigraDoc.DocumentObjectModel
 Imports MigraDoc.Rendering
 Imports Newtonsoft.Json.Linq
 Imports PdfSharp
-Imports PelveTec.VoteCountMultiViewbox.Extensions
 
 Partial Public Class VoteCountMultiViewbox
     Inherits System.Windows.Window

@@ -18,18 +18,6 @@ Partial Public Class VoteCountMultiViewbox
     Public Event NewScheduledPresentationLoaded As NewScheduledPresentationLoadedEventHandler
     Public Event HiddenSlideContentShown As HiddenSlideContentShownEventHandler
 
-    Friend WithEvents ButtonFullLeaderboard As System.Windows.Controls.Button
-    Friend WithEvents ButtonPreviousRound As System.Windows.Controls.Button
-    Friend WithEvents TextBoxRound As System.Windows.Controls.TextBox
-    Friend WithEvents ButtonNextRound As System.Windows.Controls.Button
-    Friend WithEvents ButtonPreviousMatch As System.Windows.Controls.Button
-    Friend WithEvents ButtonNextMatch As System.Windows.Controls.Button
-    Friend WithEvents GridVotes As System.Windows.Controls.Grid
-    Friend WithEvents ColumnDefinitionGridVotesPlayerImage As System.Windows.Controls.ColumnDefinition
-    Friend WithEvents Viewbox0VoteTitle As System.Windows.Controls.Viewbox
-    Friend WithEvents ButtonContinuePresentation As System.Windows.Controls.Button
-    Friend WithEvents TextBlockContinuePresentationText As System.Windows.Controls.TextBlock
-    Friend WithEvents ButtonFinalResultsContinue As System.Windows.Controls.Button
 
     Private Sub VoteCount_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         ' Auto-run starts on load only if it is enabled in preferences and not already running. A
@@ -518,6 +506,246 @@ Partial Public Class VoteCountMultiViewbox
         For Each PlayerVotes In HiddenVotesByRound(CurrentRound).Values(CurrentMatch)
             MessageBox.Show(PlayerVotes.Key & " " & PlayerVotes.Value)
         Next
+    End Sub
+
+    ''' <summary>
+    ''' Loads match CurrentMatch of RoundVotes. A "SVC Custom Slide|ID" entry is shown as that custom
+    ''' slide; any other entry fills the vote rows, hidden until ShowVote reveals them line by line.
+    ''' </summary>
+    Private Sub LoadCurrentMatchVotes()
+        ClearVoteNames()
+        If CustomSlideActive Then
+            DockPanelCustomSlide.Visibility = Visibility.Collapsed
+            ContentControlCustomSlide.Content = Nothing
+            CustomSlideActive = False
+            CurrentCustomSlideID = -1
+        End If
+        RowDefinitionHeader.Height = New GridLength(0.6, GridUnitType.Star)
+
+        TotalMatchesInRound = RoundVotes.Count
+        CurrentMatchName = ""
+        CurrentMatchVotes = New Dictionary(Of String, Double)
+        If CurrentMatch < RoundVotes.Count Then
+            CurrentMatchName = RoundVotes.Keys(CurrentMatch)
+            CurrentMatchVotes = RoundVotes.Values(CurrentMatch)
+        End If
+        CurrentVoteGetters = CurrentMatchVotes.Count
+        CurrentRevealIndex = If(RevealFromTop, 0, CurrentVoteGetters - 1)
+
+        If CurrentMatchName.StartsWith("SVC Custom Slide|") Then
+            CurrentCustomSlideID = CurrentMatchName.Split("|")(1)
+            CurrentCustomSlideObject = New CustomSlideTemplate(CurrentCustomSlideID, True)
+            ContentControlCustomSlide.Content = CurrentCustomSlideObject
+            DockPanelCustomSlide.Visibility = Visibility.Visible
+            CustomSlideActive = True
+            CurrentMatchName = CurrentCustomSlideObject.GetSlideTitle()
+            ' A full-screen slide takes the header's row as well (InitialisePresentation restores it).
+            If Controller.DatabaseCustomSlides.GetCustomSlideBySlideID(CurrentCustomSlideID, True)("FullScreen") Then RowDefinitionHeader.Height = New GridLength(0)
+        Else
+            For Row As Integer = 0 To CurrentVoteGetters - 1
+                Dim PlayerName As String = CurrentMatchVotes.Keys(Row)
+                Dim TeamName As String = If(PlayerTeamList.ContainsKey(PlayerName), PlayerTeamList(PlayerName), "")
+                Dim TitleTextBlock As TextBlock = GridVotes.FindName("TextBlock" & Row & "VoteTitle")
+                TitleTextBlock.Text = CurrentMatchVotes(PlayerName) & " Votes"
+                If Controller.Preferences.VotesBeforeReveal = "Obscure" Then
+                    CType(GridVotes.FindName("TextBlock" & Row & "VoteTitleObscure"), TextBlock).Visibility = Visibility.Visible
+                ElseIf Controller.Preferences.VotesBeforeReveal <> "Hide" Then
+                    TitleTextBlock.Visibility = Visibility.Visible
+                End If
+                CType(GridVotes.FindName("TextBlock" & Row & "VotePlayerName"), TextBlock).Text = PlayerName
+                CType(GridVotes.FindName("TextBlock" & Row & "VoteTeamName"), TextBlock).Text = TeamName
+                ' The total is the player's total once this match's votes are added.
+                If Not VoteTotalsHidden Then CType(GridVotes.FindName("TextBlock" & Row & "VotePlayerTotal"), TextBlock).Text = If(Leaderboard.ContainsKey(PlayerName), Leaderboard(PlayerName), 0) + CurrentMatchVotes(PlayerName)
+                If Controller.Preferences.PlayerImagesMatchVotes And PlayerImageList.ContainsKey(PlayerName) Then CType(GridVotes.FindName("Image" & Row & "VotePlayerPicture"), Image).Source = ConvertImageURLToImage(PlayerImageList(PlayerName), 200)
+                If Controller.Preferences.ClubLogoMatchVotes And ClubLogoImageList.ContainsKey(TeamName) Then CType(GridVotes.FindName("Image" & Row & "VoteClubLogo"), Image).Source = ConvertImageURLToImage(ClubLogoImageList(TeamName), 200)
+            Next
+        End If
+
+        TextBlockMatchName.Text = CurrentMatchName
+        TextBlockMatchHeading.Text = "Match " & (CurrentMatch + 1)
+        ButtonPreviousMatch.IsEnabled = CurrentMatch > 0
+        ButtonNextMatch.IsEnabled = CurrentMatch < TotalMatchesInRound - 1
+
+        ' One marker per match of the round, the current one solid; clicking a marker loads its match.
+        GridMatchMarkers.Children.Clear()
+        GridMatchMarkers.ColumnDefinitions.Clear()
+        For Match As Integer = 0 To TotalMatchesInRound - 1
+            Dim Marker As New Image
+            Marker.Name = "ImageMatchMarker" & Match
+            Marker.Width = 20
+            Marker.Height = 20
+            Marker.Margin = New Thickness(3)
+            Marker.Source = New DrawingImage(New GeometryDrawing(New SolidColorBrush(ConvertHexCodeToColor(Controller.Preferences.TextColour)), Nothing, New EllipseGeometry(New Point(10, 10), 10, 10)))
+            If Match <> CurrentMatch Then Marker.Opacity = 0.35
+            AddHandler Marker.MouseLeftButtonUp, AddressOf ImageMatchMarker_Click
+            GridMatchMarkers.ColumnDefinitions.Add(New ColumnDefinition)
+            Grid.SetColumn(Marker, Match)
+            GridMatchMarkers.Children.Add(Marker)
+        Next
+
+        RaiseEvent MatchLoaded(Me, New EventArgs)
+    End Sub
+
+
+    ''' <summary>
+    ''' Empties and hides every vote row and resets the reveal, so a match starts with nothing shown.
+    ''' </summary>
+    Private Sub ClearVoteNames()
+        TimerVoteAnimate.Stop()
+        For Row As Integer = 0 To MaxVoteGetters - 1
+            For Each Part As String In {"VoteTitle", "VoteTitleObscure", "VotePlayerName", "VoteTeamName", "VotePlayerTotal"}
+                Dim PartTextBlock As TextBlock = GridVotes.FindName("TextBlock" & Row & Part)
+                PartTextBlock.Visibility = Visibility.Hidden
+                If Part <> "VoteTitleObscure" Then PartTextBlock.Text = ""
+            Next
+            For Each Part As String In {"VotePlayerPicture", "VoteClubLogo"}
+                Dim PartImage As Image = GridVotes.FindName("Image" & Row & Part)
+                PartImage.Source = Nothing
+                PartImage.Visibility = Visibility.Hidden
+            Next
+            ' Drops a blocker animation still holding the row covered.
+            CType(GridVotes.FindName("Border" & Row & "VoteBlocker"), Border).BeginAnimation(FrameworkElement.WidthProperty, Nothing)
+        Next
+        ColumnDefinitionGridVotesPlayerImage.Width = New GridLength(0)
+        CurrentVoteVisible = 0
+        HighlightLeaderboardItem("")
+    End Sub
+
+
+    ''' <summary>
+    ''' Sorts Leaderboard (most votes first, ties by name) and shows its top 5. With KeepShownVotes
+    ''' False it is first worked out again from the vote file up to the match before the current one,
+    ''' which drops the votes shown since.
+    ''' </summary>
+    Private Sub UpdateLeaderboard(KeepShownVotes As Boolean)
+        If Not KeepShownVotes Then Leaderboard = Votes.CalculateLeaderboard(True, True, CurrentRound - 1, CurrentMatch - 1)
+        Leaderboard = Leaderboard.OrderBy(Function(Player) Player.Key).OrderByDescending(Function(Player) Player.Value).ToDictionary(Function(Player) Player.Key, Function(Player) Player.Value)
+        ' While the totals are hidden the top 5 stays empty (see ToggleVoteTotalsVisibility).
+        If VoteTotalsHidden Then Exit Sub
+
+        Dim HasPicture As Boolean = False
+        For Position As Integer = 1 To 5
+            Dim TeamTextBlock As TextBlock = FindName("TextBlockLeaderboardTeamName" & Position)
+            Dim ClubLogo As Image = FindName("ImageLeaderboardClubLogo" & Position)
+            Dim PlayerPicture As Image = FindName("ImageLeaderboardPlayerPicture" & Position)
+            Dim PlayerName As String = ""
+            If Leaderboard.Count >= Position Then PlayerName = Leaderboard.Keys(Position - 1)
+            Dim TeamName As String = If(PlayerTeamList.ContainsKey(PlayerName), PlayerTeamList(PlayerName), "")
+
+            CType(FindName("TextBlockLeaderboardPlayerName" & Position), TextBlock).Text = PlayerName
+            CType(FindName("TextBlockLeaderboardPlayerTotal" & Position), TextBlock).Text = If(PlayerName = "", "", Leaderboard(PlayerName).ToString)
+            TeamTextBlock.Text = TeamName
+            ClubLogo.Source = Nothing
+            PlayerPicture.Source = Nothing
+            If Controller.Preferences.ClubLogoLeaderboards And ClubLogoImageList.ContainsKey(TeamName) Then
+                ClubLogo.Source = ConvertImageURLToImage(ClubLogoImageList(TeamName), 100)
+                TeamTextBlock.Text = ""
+            End If
+            If Controller.Preferences.PlayerImagesLeaderboards And PlayerImageList.ContainsKey(PlayerName) Then
+                PlayerPicture.Source = ConvertImageURLToImage(PlayerImageList(PlayerName), 100)
+                HasPicture = True
+            End If
+        Next
+        ColumnDefinitionLeaderboardPlayerImage.Width = New GridLength(If(HasPicture, 0.2, 0), GridUnitType.Star)
+    End Sub
+
+
+    ''' <summary>
+    ''' Shows the player's line of the top 5 leaderboard in bold and the other lines in normal weight.
+    ''' </summary>
+    Private Sub HighlightLeaderboardItem(PlayerName As String)
+        For Position As Integer = 1 To 5
+            Dim NameTextBlock As TextBlock = FindName("TextBlockLeaderboardPlayerName" & Position)
+            NameTextBlock.FontWeight = If(PlayerName <> "" And NameTextBlock.Text = PlayerName, FontWeights.Bold, FontWeights.Normal)
+            CType(FindName("TextBlockLeaderboardPlayerTotal" & Position), TextBlock).FontWeight = NameTextBlock.FontWeight
+        Next
+    End Sub
+
+
+    ''' <summary>
+    ''' Shows the final results (FinalResults, without ineligible players) over the presentation. Key
+    ''' presses wait for TimerPauseOnFinalResults before they move the results on.
+    ''' </summary>
+    Private Sub LoadResultsScreen()
+        Dim Backgrounds As List(Of String) = If(BackgroundImageLocationList.Count > ScheduleIndex, BackgroundImageLocationList(ScheduleIndex), New List(Of String))
+        ' UpdateBackgroundImage has already moved CurrentBackgroundIndex past the image on show.
+        Dim BackgroundImage As String = If(Backgrounds.Count > 0, Backgrounds((CurrentBackgroundIndex + Backgrounds.Count - 1) Mod Backgrounds.Count), "")
+
+        FinalResultsScreenObject = New FinalResults(PresentationTitle, Schedule(ScheduleIndex)("VoteFileName"), Votes.StripIneligiblePlayers(Leaderboard), PlayerImageList, PlayerTeamList, ClubLogoImageList, BackgroundImage)
+        ContentControlFinalResults.Content = FinalResultsScreenObject
+        DockPanelFinalResults.Visibility = Visibility.Visible
+        FinalResultsScreenActive = True
+
+        If FinalResultsScreenObject.FinalResultsComplete Then
+            ButtonFinalResultsContinue.Content = "Next Presentation"
+            ButtonFinalResultsContinue.Visibility = If(Schedule.Count > ScheduleIndex + 1, Visibility.Visible, Visibility.Hidden)
+        Else
+            ButtonFinalResultsContinue.Content = "Next Results Slide"
+            ButtonFinalResultsContinue.Visibility = Visibility.Visible
+        End If
+        If Not ButtonsHidden Then ViewboxFinalResultsButtons.Visibility = Visibility.Visible
+        TimerPauseOnFinalResults.Start()
+    End Sub
+
+
+    ''' <summary>
+    ''' Returns the items in a random order as a new list, leaving the caller's list as it is. A Count
+    ''' of -1 keeps every item; otherwise only the first Count are returned.
+    ''' </summary>
+    Private Function RandomiseArray(Items As List(Of String), Count As Integer) As List(Of String)
+        Dim Generator As New Random
+        Dim Shuffled As List(Of String) = Items.OrderBy(Function(Item) Generator.Next()).ToList()
+        If Count > -1 And Count < Shuffled.Count Then Shuffled.RemoveRange(Count, Shuffled.Count - Count)
+        Return Shuffled
+    End Function
+
+
+    ''' <summary>
+    ''' Vote reveal timer: each tick reveals the next line of the current match until all are shown.
+    ''' </summary>
+    Private Sub TimerTick_Changed(sender As Object, e As EventArgs)
+        If CurrentVoteVisible < CurrentVoteGetters Then
+            RevealVoteLine()
+        Else
+            Timer.Stop()
+        End If
+    End Sub
+
+
+    ''' <summary>
+    ''' Opens the full leaderboard of the votes shown so far over the presentation, or closes it when
+    ''' it is open. A disabled button (ButtonFullLeaderboard during the final results) only closes it.
+    ''' </summary>
+    Private Sub ButtonFullLeaderboard_Click(sender As Object, e As RoutedEventArgs) Handles ButtonFullLeaderboard.Click, ButtonFinalResultsFullLeaderboard.Click, HyperlinkCloseFullLeaderboard.Click
+        Try
+            If AutoRunActive And CalledByButton Then
+                DisableAutoRun()
+            End If
+            If FullLeaderboardActive Then
+                DockPanelFullLeaderboard.Visibility = Visibility.Collapsed
+                ViewboxCloseFullLeaderboard.Visibility = Visibility.Collapsed
+                ContentControlFullLeaderboard.Content = Nothing
+                FullLeaderboardActive = False
+            ElseIf sender.IsEnabled Then
+                FullLeaderboardContent = New FullLeaderboard2(Leaderboard, PlayerTeamList, ClubLogoImageList, Votes.GetIneligiblePlayersList(), Controller.Preferences.FinalResultsHideIneligibleOnFullLeaderboard, True)
+                ContentControlFullLeaderboard.Content = FullLeaderboardContent
+                DockPanelFullLeaderboard.Visibility = Visibility.Visible
+                ' With animations the panel (docked to the bottom) slides up over the votes.
+                If Controller.Preferences.UseAnimations Then Controller.AnimateControl(DockPanelFullLeaderboard, FrameworkElement.HeightProperty, 300, 0, GridWrapper.ActualHeight - RowDefinitionHeader.ActualHeight)
+                FullLeaderboardActive = True
+                If ButtonsHidden Then
+                    FullLeaderboardContent.HideButtons()
+                ElseIf Not FinalResultsScreenActive Then
+                    ViewboxCloseFullLeaderboard.Visibility = Visibility.Visible
+                End If
+            Else
+                Exit Sub
+            End If
+            RaiseEvent FullLeaderboardDisplayed(Me, New EventArgs)
+        Catch ex As Exception
+            Controller.LogEvent("VoteCount - ButtonFullLeaderboard", ex)
+            MessageBox.Show("Error: " + ex.Message, "Error")
+        End Try
     End Sub
 
 End Class
