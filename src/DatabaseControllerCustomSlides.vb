@@ -582,6 +582,7 @@ Public Class DatabaseControllerCustomSlides
 		Dim QueryResult As Integer = DBQueryNonReturn(QueryDeleteCustomSlide, Inputs)
 		DeleteSlideTextBySlideID(SlideID)
 		DeleteSlideImagesBySlideID(SlideID)
+		DeleteSlideVideosBySlideID(SlideID)
 	End Sub
 
 
@@ -598,7 +599,7 @@ Public Class DatabaseControllerCustomSlides
 
 
 	''' <summary>
-	''' Goes through DeleteSlide for each slide so image files are removed from disk as well.
+	''' Goes through DeleteSlide for each slide so image and video files are removed from disk as well.
 	''' </summary>
 	Public Sub DeleteSlidesBySlideGroup(GroupName As String)
 		'Get all of the custom slides by slide group and delete them
@@ -647,6 +648,23 @@ Public Class DatabaseControllerCustomSlides
 			Dim QueryResult As Integer = DBQueryNonReturn(QueryDeleteCustomSlideImagesBySlideID, Inputs)
 		Catch ex As Exception
 			Controller.LogEvent("DatabaseController - DeleteSlideImageBySlideID", ex.Message)
+			MessageBox.Show("Error: " & ex.Message)
+		End Try
+	End Sub
+
+
+	Public Sub DeleteSlideVideosBySlideID(SlideID As Integer)
+		Try
+			For Each Video In GetSlideVideoElements(SlideID)
+				If File.Exists(Controller.Preferences().ProjectFolderMediaCustomSlides() + Video("VideoName")) Then
+					File.Delete(Controller.Preferences().ProjectFolderMediaCustomSlides() + Video("VideoName"))
+				End If
+			Next
+			Dim Inputs As New List(Of String)
+			Inputs.Add(SlideID)
+			Dim QueryResult As Integer = DBQueryNonReturn(QueryDeleteCustomSlideVideosBySlideID, Inputs)
+		Catch ex As Exception
+			Controller.LogEvent("DatabaseController - DeleteSlideVideosBySlideID", ex.Message)
 			MessageBox.Show("Error: " & ex.Message)
 		End Try
 	End Sub
