@@ -95,8 +95,6 @@ Partial Public Class VoteCount
     Dim TimerVoteAnimateClear As New System.Windows.Threading.DispatcherTimer
     Public Leaderboard As New Dictionary(Of String, Double)
 
-    Friend WithEvents TextBlockPresentationTitle As TextBlock
-    Friend WithEvents ComboBoxPresentationTitle As ComboBox
 
     Public Sub New(ByVal NewSchedule As List(Of Dictionary(Of String, String)))
         InitializeComponent()

@@ -198,6 +198,8 @@ Partial Public Class VoteCount
                 DockPanelFinalResults.Visibility = Visibility.Collapsed
                 ViewboxFinalResultsButtons.Visibility = Visibility.Collapsed
                 ContentControlFinalResults.Content = Nothing
+                ' Continue disables the leaderboard button on the way to the final results.
+                ButtonFullLeaderboard.IsEnabled = True
             End If
             If ButtonsHidden = True Then
                 ToggleButtonVisibility("Hide")
@@ -423,6 +425,10 @@ Partial Public Class VoteCount
                     ' index 1 is removed each time, so 5 rows give 4 removals and leave 1.
                     For g As Integer = 1 To GridVotes.RowDefinitions.Count - 1
                         GridVotes.RowDefinitions.RemoveAt(1)
+                    Next
+                    ' The elements of the rows an earlier call built go with their rows.
+                    For Each OldRowElement As UIElement In GridVotes.Children.OfType(Of UIElement)().Where(Function(Element) Grid.GetRow(Element) > 0).ToList()
+                        GridVotes.Children.Remove(OldRowElement)
                     Next
                     ' Builds rows 1 to MaxVoteGetters - 1 below the fixed row 0, each titled with
                     ' its row number, so MaxVoteGetters 3 adds rows titled 1 Votes and 2 Votes.

@@ -268,7 +268,7 @@ Partial Public Class VoteCount
             If IsNumeric(sender.Text) Then
                 ' This jumps to the typed round at its first match. Previous Match starts disabled
                 ' because CurrentMatch is 0.
-                If RoundNames.Contains(sender.Text) And AllVotesByRound(sender.Text).Count > 0 Then
+                If RoundNames.Contains(sender.Text) AndAlso AllVotesByRound(sender.Text).Count > 0 Then
                     Dim ThisRound As Integer = sender.Text
                     CurrentRound = ThisRound
                     CurrentMatch = 0
