@@ -98,7 +98,7 @@ Public Class PresentationMainCC
                 If FileList.Count > 0 Then
                     Dim i As Integer = 0
                     Dim previous As String = ""
-                    For Each name In FileList
+                    For Each name As String In FileList
                         Dim Item As New ComboBoxItem
                         Item.Content = name
                         ComboBoxVoteFileList.Items.Add(Item)
@@ -125,7 +125,7 @@ Public Class PresentationMainCC
                 If FileList.Count > 0 Then
                     Dim i As Integer = 0
                     Dim previous As String = ""
-                    For Each name In FileList
+                    For Each name As String In FileList
                         Dim Item As New ComboBoxItem
                         Item.Content = name
                         ComboBoxCustomSlideGroupListShared.Items.Add(Item)
@@ -149,7 +149,7 @@ Public Class PresentationMainCC
                 If FileList.Count > 0 Then
                     Dim i As Integer = 0
                     Dim previous As String = ""
-                    For Each name In FileList
+                    For Each name As String In FileList
                         Dim Item As New ComboBoxItem
                         Item.Content = name
                         ComboBoxScheduleListShared.Items.Add(Item)
@@ -392,10 +392,20 @@ Public Class PresentationMainCC
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The Presenter Controls tab shows, and opens, while a presentation runs.
+    ''' </summary>
     Private Sub ShowPresenterControls()
+        TabItemPresenterControls.Visibility = Visibility.Visible
+        TabItemPresenterControls.IsSelected = True
     End Sub
 
+    ''' <summary>
+    ''' Hidden otherwise; if it was open, the Home tab opens instead.
+    ''' </summary>
     Private Sub HidePresenterControls()
+        If TabItemPresenterControls.IsSelected Then TabItemHome.IsSelected = True
+        TabItemPresenterControls.Visibility = Visibility.Collapsed
     End Sub
 
 
@@ -507,6 +517,8 @@ Public Class PresentationMainCC
     End Sub
 
     Private Sub TabControlPresentationOptions_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles TabControlPresentationOptions.SelectionChanged
+        ' The lists inside the tabs raise SelectionChanged too, and it bubbles up to here.
+        If e.Source IsNot TabControlPresentationOptions Then Return
         ' Pending preference changes are saved whenever the tab changes, before any tutorial
         ' opens.
         CheckIfPreferencesChanged()
