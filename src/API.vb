@@ -6,8 +6,9 @@ Imports System.Net.Http
 Imports System.Windows
 Public Class API
     Private OLDAPIURL As String = "http://ws.legacy-api.example/api/"
-    Private OLDAPIURLSSL As String = "https://ws.legacy-api.example/api/"
-    Private APIURL As String = "https://api.new-api.example/api/"
+    ' The appSettings entry ApiBaseAddress (App.config), where present, replaces both addresses.
+    Private OLDAPIURLSSL As String = If(System.Configuration.ConfigurationManager.AppSettings("ApiBaseAddress"), "https://ws.legacy-api.example/api/")
+    Private APIURL As String = If(System.Configuration.ConfigurationManager.AppSettings("ApiBaseAddress"), "https://api.new-api.example/api/")
     Private BearerToken As String
 
     ''' <summary>
@@ -108,7 +109,6 @@ Public Class API
                     Else
                         newsList = newContact
                     End If
-                    newsList = newContact
                 End If
             End If
 

@@ -57,7 +57,7 @@ Public Class AuthController
                     If Not err_obj Is Nothing Then
                         response.Message = err_obj.GetValue("Message")
 
-                        If err_obj.Errors Is Nothing Then
+                        If err_obj.Errors IsNot Nothing Then
                             response.Errors = err_obj.GetValue("Errors")
                         End If
                     End If
@@ -352,7 +352,7 @@ Public Class AuthController
                 ' expiry date.
                 Dim LFormattedExpiry As Date = LExpiry.ToString("yyyy-MM-dd")
                 Dim LOtherDetails As String = LicenceSerial("Other")
-                OfflineLicence = New OfflineLicence(LName, LFormattedExpiry, LicenceCode, LOtherDetails)
+                OfflineLicence = New OfflineLicence(LName, LFormattedExpiry, LOtherDetails, LicenceCode)
             Catch
                 CurrentOfflineLicence = Nothing
             End Try
