@@ -1,0 +1,60 @@
+Imports System.Configuration
+Imports System.Net
+Imports Newtonsoft.Json
+Imports Xunit
+
+''' <summary>
+''' Sign-in, licence refresh, news and the latest version against the stand-in server (stubs/ApiStub).
+''' </summary>
+Public Class AccountTests
+    Implements IClassFixture(Of ApiStubServer)
+
+    <Fact>
+    Public Sub SignInIsRefusedWithTheServersMessage()
+        Dim Response As PelveTec.LoginResponse = New PelveTec.AuthController().Login("someone@example.org", "secret").Result
+
+        Assert.False(Response.IsSuccess)
+        Assert.Equal(401, Response.StatusCode)
+        Assert.Equal(ApiStub.ApiStub.RefusedMessage, Response.Message)
+        Assert.Equal({"Unauthenticated."}, Response.Errors)
+        Assert.Null(PelveTec.AuthController.LoggedInUser)
+        Assert.False(PelveTec.AuthController.IsLicenced)
+    End Sub
+
+    <Fact>
+    Public Sub LicenceRefreshIsRefused()
+        Dim Response As PelveTec.LoginResponse = New PelveTec.AuthController().RefreshFromAPI(True).Result
+
+        ' The refusal is recorded before the stored user is removed; that step names MessageBox, so without
+        ' WPF (Mono) it fails there and the server's message gives way to the load error.
+        Assert.False(Response.IsSuccess)
+        Assert.Equal(401, Response.StatusCode)
+        Assert.False(PelveTec.AuthController.IsLicenced)
+    End Sub
+
+    <Fact>
+    Public Sub NewsAndLatestVersionAreReadFromTheServer()
+        Dim API As New PelveTec.API
+        Dim News = JsonConvert.DeserializeObject(Of List(Of PelveTec.NewsObject))(API.RequestGetSelfHost("news"))
+        Dim Latest = JsonConvert.DeserializeObject(Of PelveTec.VersionInfo)(API.RequestGetSelfHost("versionhistory/latest"))
+
+        Assert.Equal({3, 2, 1}, News.Select(Function(N) N.ID))
+        Assert.Equal("Read more", News(0).Link_Label)
+        Assert.Equal("1.10.0.0", Latest.Version_Number)
+        Assert.Equal(New Date(2026, 6, 20), Latest.Release_Date)
+    End Sub
+End Class
+
+''' <summary>
+''' Starts the stand-in server on the port of the ApiBaseAddress setting, which tests/App.config points at
+''' 127.0.0.1.
+''' </summary>
+Public Class ApiStubServer
+    Implements IDisposable
+
+    Private ReadOnly Stub As HttpListener = ApiStub.ApiStub.Start(New Uri(ConfigurationManager.AppSettings("ApiBaseAddress")).Port, AppDomain.CurrentDomain.BaseDirectory)
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Stub.Close()
+    End Sub
+End Class
