@@ -54,6 +54,7 @@ Partial Public Class Main2
 		End If
 		If Controller.IsDemoMode Then TextBlockLicenceDetails.Text &= If(TextBlockLicenceDetails.Text = "", "", Environment.NewLine) & "Demo mode: no valid licence"
 		ButtonLogout.Visibility = If(User Is Nothing, Visibility.Collapsed, Visibility.Visible)
+		ShowAccountControls(User IsNot Nothing)
 	End Sub
 
 	Private Sub ButtonRefreshLicence_Click(sender As Object, e As RoutedEventArgs) Handles ButtonRefreshLicence.Click
@@ -125,6 +126,105 @@ Partial Public Class Main2
 		Catch ex As Exception
 			Controller.LogEvent("Main2 - CreateProjectFolders", ex)
 			MessageBox.Show("Error: " & ex.Message, "Error")
+		End Try
+	End Sub
+#End Region
+
+#Region " Account "
+	Dim API As New API
+
+	''' <summary>
+	''' The sign-in form while nobody is signed in, the account details while someone is.
+	''' </summary>
+	Private Sub ShowAccountControls(SignedIn As Boolean)
+		StackPanelSignIn.Visibility = If(SignedIn, Visibility.Collapsed, Visibility.Visible)
+		ButtonAccount.Visibility = If(SignedIn, Visibility.Visible, Visibility.Collapsed)
+	End Sub
+
+	Private Async Sub Account_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+		Await LoadNews()
+		Await CheckForUpdates(False)
+	End Sub
+
+	''' <summary>
+	''' Signs in, then shows the licence state; a refused sign-in shows the server's message.
+	''' </summary>
+	Private Async Sub ButtonSignIn_Click(sender As Object, e As RoutedEventArgs) Handles ButtonSignIn.Click
+		ButtonSignIn.IsEnabled = False
+		TextBlockSignInMessage.Text = ""
+		TextBlockLicenceRefreshMessage.Visibility = Visibility.Visible
+		Dim Response As LoginResponse = Await Controller.Auth.Login(TextBoxSignInEmail.Text, PasswordBoxSignIn.Password)
+		PasswordBoxSignIn.Clear()
+		RefreshLicenceDetails()
+		TextBlockLicenceRefreshMessage.Visibility = Visibility.Collapsed
+		If AuthController.LoggedInUser Is Nothing Then TextBlockSignInMessage.Text = String.Join(" ", {"Sign-in failed:", Response.Message}.Concat(Response.Errors))
+		ButtonSignIn.IsEnabled = True
+	End Sub
+
+	Private Sub ButtonAccount_Click(sender As Object, e As RoutedEventArgs) Handles ButtonAccount.Click
+		Dim AccountWindow As New Window With {.Title = "Account", .Content = New AccountDetails, .Owner = Me, .Width = 800, .Height = 450, .WindowStartupLocation = WindowStartupLocation.CenterOwner}
+		AccountWindow.ShowDialog()
+	End Sub
+
+	Private Async Sub ButtonCheckForUpdates_Click(sender As Object, e As RoutedEventArgs) Handles ButtonCheckForUpdates.Click
+		Await CheckForUpdates(True)
+	End Sub
+
+	''' <summary>
+	''' Opens DialogCheckForUpdates when the latest version is newer than this program's. At start a
+	''' version the user chose to skip opens nothing; from the button it opens with "Skip" ticked.
+	''' </summary>
+	Private Async Function CheckForUpdates(FromButton As Boolean) As Task
+		Dim Latest As VersionInfo = Await Task.Run(Function() API.GetLatestVersionInfo())
+		Dim LatestVersion As Version = Nothing
+		If Version.TryParse(Latest.Version_Number, LatestVersion) AndAlso LatestVersion > My.Application.Info.Version AndAlso (FromButton OrElse Latest.Version_Number <> Controller.Preferences.AutoUpdateSkipVersion) Then
+			Dim Dialog As New DialogCheckForUpdates(Latest) With {.Owner = Me}
+			Dialog.ShowDialog()
+		ElseIf FromButton Then
+			MessageBox.Show("No newer version was found. Installed version: " & My.Application.Info.Version.ToString, "Check For Updates")
+		End If
+	End Function
+
+	Private Sub ButtonAbout_Click(sender As Object, e As RoutedEventArgs) Handles ButtonAbout.Click
+		Dim About As New DialogAboutScreen With {.Owner = Me}
+		About.ShowDialog()
+	End Sub
+
+	''' <summary>
+	''' Lists the news, the newest first. Items after Preferences.PreviousNewsMessageID are marked new and
+	''' open the list; the newest is then kept as seen.
+	''' </summary>
+	Private Async Function LoadNews() As Task
+		Dim News As List(Of NewsObject) = Await Task.Run(Function() API.GetNewsArticles())
+		Dim LastSeen As Integer = Controller.Preferences.PreviousNewsMessageID
+		StackPanelNews.Children.Clear()
+		For Each Item In News.OrderByDescending(Function(N) N.Created_At)
+			Dim Text As New TextBlock With {.TextWrapping = TextWrapping.Wrap, .Margin = New Thickness(0, 4, 0, 4)}
+			Text.Inlines.Add(New Run(If(Item.ID > LastSeen, "NEW: ", "") & Item.Title & " (" & Item.Created_At.ToString("yyyy-MM-dd") & ")") With {.FontWeight = FontWeights.Bold})
+			Text.Inlines.Add(New LineBreak)
+			Text.Inlines.Add(New Run(Item.Details))
+			If Uri.IsWellFormedUriString(Item.Link_Address, UriKind.Absolute) AndAlso New Uri(Item.Link_Address).Scheme.StartsWith(Uri.UriSchemeHttp) Then
+				Dim Link As New Hyperlink(New Run(If(String.IsNullOrWhiteSpace(Item.Link_Label), Item.Link_Address, Item.Link_Label))) With {.NavigateUri = New Uri(Item.Link_Address)}
+				AddHandler Link.Click, AddressOf HyperlinkNews_Click
+				Text.Inlines.Add(New LineBreak)
+				Text.Inlines.Add(Link)
+			End If
+			StackPanelNews.Children.Add(Text)
+		Next
+		If News.Any(Function(N) N.ID > LastSeen) Then
+			ExpanderNews.Header = "News (new)"
+			ExpanderNews.IsExpanded = True
+			Controller.Preferences.PreviousNewsMessageID = News.Max(Function(N) N.ID)
+		End If
+	End Function
+
+	Private Sub HyperlinkNews_Click(sender As Object, e As RoutedEventArgs)
+		Try
+			Mouse.OverrideCursor = Cursors.AppStarting
+			Process.Start(CType(sender, Hyperlink).NavigateUri.AbsoluteUri)
+		Catch
+		Finally
+			Mouse.OverrideCursor = Nothing
 		End Try
 	End Sub
 #End Region
