@@ -33,6 +33,7 @@ Partial Public Class Main2
 		Controller.Preferences.UpdateLastOpenedDetails()
 		UpdateProjectFolderList()
 		If Controller.Preferences.ProjectFolder <> "" Then CreateProjectFolders()
+		ShowHomeScreen()
 		If Controller.Preferences.ShowTutorialGettingStarted Then ShowTutorial("GettingStarted", True)
 	End Sub
 
@@ -106,10 +107,12 @@ Partial Public Class Main2
 			MessageBox.Show("The folder " & Folder & " could not be found.", "Project Folder")
 			Return
 		End If
+		SaveHomeScreenPreferences()
 		Controller.Preferences.ProjectFolder = Folder
 		Controller.Preferences.AddToPreviousProjectFolderList(Controller.Preferences.ProjectFolder)
 		CreateProjectFolders()
 		Controller.Preferences.ReloadPreferences()
+		ShowHomeScreen()
 		Dispatcher.BeginInvoke(Sub() UpdateProjectFolderList())
 	End Sub
 
@@ -226,6 +229,25 @@ Partial Public Class Main2
 		Finally
 			Mouse.OverrideCursor = Nothing
 		End Try
+	End Sub
+#End Region
+
+#Region " Home Screen "
+	''' <summary>
+	''' The home screen reads the project folder's vote files, slide groups, schedules and images
+	''' when made, so it is made again for each project folder.
+	''' </summary>
+	Private Sub ShowHomeScreen()
+		ContentControlMain.Content = New PresentationMainCC
+	End Sub
+
+	''' <summary>
+	''' Pending preference changes belong to the folder they were made in. The old home screen saves
+	''' them only when it unloads, after the switch, so they are saved before it.
+	''' </summary>
+	Private Sub SaveHomeScreenPreferences()
+		Dim HomeScreen As PresentationMainCC = TryCast(ContentControlMain.Content, PresentationMainCC)
+		If HomeScreen IsNot Nothing AndAlso HomeScreen.PreferencesDialogContent.PreferencesChanged Then HomeScreen.PreferencesDialogContent.SavePreferences()
 	End Sub
 #End Region
 
