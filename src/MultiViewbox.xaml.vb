@@ -74,7 +74,6 @@ Partial Public Class VoteCountMultiViewbox
     Private TimerVoteAnimateClear As New DispatcherTimer
     Public Leaderboard As New Dictionary(Of String, Double)
 
-
     Public Sub New(NewSchedule As List(Of Dictionary(Of String, String)))
         InitializeComponent()
         ' Set before UpdateScheduleList runs.

@@ -27,5 +27,4 @@ Partial Public Class VoteCountMultiViewbox
 
     'Controls
 
-
 End Class
