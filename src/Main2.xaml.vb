@@ -181,10 +181,12 @@ Partial Public Class Main2
 
 	Private Sub ButtonArchives_Click(sender As Object, e As RoutedEventArgs) Handles ButtonArchives.Click
 		ShowVoteFileWindow(Function() New Archives)
+		TryCast(ContentControlMain.Content, PresentationMainCC)?.UpdatePresentationList()
 	End Sub
 
 	Private Sub ButtonRestoreBackup_Click(sender As Object, e As RoutedEventArgs) Handles ButtonRestoreBackup.Click
 		ShowVoteFileWindow(Function() New RestoreBackup)
+		TryCast(ContentControlMain.Content, PresentationMainCC)?.UpdatePresentationList()
 	End Sub
 #End Region
 
