@@ -97,7 +97,17 @@ Public Class Archives
                         ' radio that is ticked.
                         AddHandler radio.Checked, AddressOf ArchiveVoteFileSelected
                         AddHandler radio.Unchecked, AddressOf ArchiveVoteFileUnselected
-                        StackPanelArchiveVoteFileList.Children.Add(radio)
+                        ' The preview link carries the file name in its ToolTip for PreviewVoteFile.
+                        Dim PreviewLink As New Hyperlink With {.ToolTip = radio.Content}
+                        PreviewLink.Inlines.Add("Preview")
+                        AddHandler PreviewLink.Click, AddressOf PreviewVoteFile
+                        Dim PreviewText As New TextBlock With {.VerticalAlignment = VerticalAlignment.Center}
+                        PreviewText.Inlines.Add(PreviewLink)
+                        radio.GroupName = "ArchiveVoteFiles"
+                        Dim VoteFilePanel As New WrapPanel
+                        VoteFilePanel.Children.Add(radio)
+                        VoteFilePanel.Children.Add(PreviewText)
+                        StackPanelArchiveVoteFileList.Children.Add(VoteFilePanel)
                     End If
                 Next
             End If
