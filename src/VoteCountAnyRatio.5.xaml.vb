@@ -18,9 +18,6 @@ Imports System.Windows.Media
 Imports System.Windows.Markup
 Imports MigraDoc.DocumentObjectModel.Shapes.Charts
 Imports MigraDoc.DocumentObjectModel.Fields
-Imports System.Windows.Xps.Packaging
-Imports System.Windows.Xps
-Imports System.Printing
 
 Imports System.Windows.Media.Animation
 Imports System.Windows.Interop
