@@ -994,7 +994,7 @@ Public Class VoteClass
             Section.Footers.Primary.Add(ParaTopHeader)
 
             Dim RoundFormat As Style = Document.Styles.AddStyle("RoundHeading", "Normal")
-            RoundFormat.Font.Name = "Tahoma"
+            RoundFormat.Font.Name = "Verdana"
             RoundFormat.Font.Size = 16
             RoundFormat.Font.Bold = True
             RoundFormat.Font.Underline = Underline.Single
@@ -1005,7 +1005,7 @@ Public Class VoteClass
             RoundFormat.ParagraphFormat.Alignment = ParagraphAlignment.Center
 
             RoundFormat = Document.Styles.AddStyle("RoundHeadingPageBreak", "Normal")
-            RoundFormat.Font.Name = "Tahoma"
+            RoundFormat.Font.Name = "Verdana"
             RoundFormat.Font.Size = 16
             RoundFormat.Font.Bold = True
             RoundFormat.Font.Underline = Underline.Single
@@ -1016,7 +1016,7 @@ Public Class VoteClass
             RoundFormat.ParagraphFormat.Alignment = ParagraphAlignment.Center
 
             Dim MatchNameFormat As Style = Document.Styles.AddStyle("MatchNameHeading", "Normal")
-            MatchNameFormat.Font.Name = "Tahoma"
+            MatchNameFormat.Font.Name = "Verdana"
             MatchNameFormat.Font.Size = 15
             MatchNameFormat.Font.Bold = True
             MatchNameFormat.Font.Color = Colors.Black
@@ -1026,7 +1026,7 @@ Public Class VoteClass
             MatchNameFormat.ParagraphFormat.Alignment = ParagraphAlignment.Left
 
             Dim VoteFormat As Style = Document.Styles("Heading1")
-            VoteFormat.Font.Name = "Tahoma"
+            VoteFormat.Font.Name = "Verdana"
             VoteFormat.Font.Size = 22
             VoteFormat.Font.Bold = True
             VoteFormat.Font.Color = Colors.Black
@@ -1035,7 +1035,7 @@ Public Class VoteClass
             VoteFormat.ParagraphFormat.Alignment = ParagraphAlignment.Center
 
             VoteFormat = Document.Styles("Heading2")
-            VoteFormat.Font.Name = "Tahoma"
+            VoteFormat.Font.Name = "Verdana"
             VoteFormat.Font.Size = 18
             VoteFormat.Font.Bold = True
             VoteFormat.Font.Color = Colors.Black
@@ -1045,7 +1045,7 @@ Public Class VoteClass
             VoteFormat.ParagraphFormat.Alignment = ParagraphAlignment.Center
 
             VoteFormat = Document.Styles("Normal")
-            VoteFormat.Font.Name = "Tahoma"
+            VoteFormat.Font.Name = "Verdana"
             VoteFormat.Font.Size = 15
             VoteFormat.ParagraphFormat.SpaceBefore = 4
             VoteFormat.ParagraphFormat.SpaceAfter = 4
