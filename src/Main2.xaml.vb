@@ -306,6 +306,14 @@ Partial Public Class Main2
 		Dim HomeScreen As PresentationMainCC = TryCast(ContentControlMain.Content, PresentationMainCC)
 		If HomeScreen IsNot Nothing AndAlso HomeScreen.PreferencesDialogContent.PreferencesChanged Then HomeScreen.PreferencesDialogContent.SavePreferences()
 	End Sub
+
+	''' <summary>
+	''' Closing this window ends the program, and no Unloaded is raised once it ends, so pending
+	''' preference changes are saved here.
+	''' </summary>
+	Private Sub Main2_Closing(sender As Object, e As ComponentModel.CancelEventArgs) Handles Me.Closing
+		SaveHomeScreenPreferences()
+	End Sub
 #End Region
 
 End Class
