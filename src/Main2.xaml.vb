@@ -32,7 +32,7 @@ Partial Public Class Main2
 		RefreshLicenceDetails()
 		Controller.Preferences.UpdateLastOpenedDetails()
 		UpdateProjectFolderList()
-		If Controller.Preferences.ProjectFolder <> "" Then CreateProjectFolders()
+		If IO.Directory.Exists(Controller.Preferences.ProjectFolder) Then CreateProjectFolders()
 		ShowHomeScreen()
 		If Controller.Preferences.ShowTutorialGettingStarted Then ShowTutorial("GettingStarted", True)
 	End Sub
