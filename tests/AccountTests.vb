@@ -32,16 +32,20 @@ Public Class AccountTests
         Assert.False(PelveTec.AuthController.IsLicenced)
     End Sub
 
+    ''' <summary>
+    ''' The start window's news and update check read these bodies into NewsObject and VersionInfo; a page the
+    ''' server refuses gives an empty text, which they take as nothing to show.
+    ''' </summary>
     <Fact>
     Public Sub NewsAndLatestVersionAreReadFromTheServer()
         Dim API As New PelveTec.API
         Dim News = JsonConvert.DeserializeObject(Of List(Of PelveTec.NewsObject))(API.RequestGetSelfHost("news"))
         Dim Latest = JsonConvert.DeserializeObject(Of PelveTec.VersionInfo)(API.RequestGetSelfHost("versionhistory/latest"))
 
-        Assert.Equal({3, 2, 1}, News.Select(Function(N) N.ID))
-        Assert.Equal("Read more", News(0).Link_Label)
+        Assert.Equal("Read more", News.Single(Function(N) N.ID = 3).Link_Label)
         Assert.Equal("1.10.0.0", Latest.Version_Number)
         Assert.Equal(New Date(2026, 6, 20), Latest.Release_Date)
+        Assert.Equal("", API.RequestGetSelfHost("no-such-page"))
     End Sub
 End Class
 

@@ -23,4 +23,23 @@ Public Class ControllerTests
         Assert.False(Controller.IsValidFileName("Season: 2024?"))
         Assert.False(Controller.IsValidFileName("  "))
     End Sub
+
+    ''' <summary>
+    ''' Without a licence the program runs in demo mode: the vote file list holds the samples, and a VoteClass
+    ''' keeps a sample's name as its vote file though no such file exists (ModifyPlayerList's demo path). The
+    ''' samples' texts come from My.Resources, which Mono can't read once an incremental WPF build has added
+    ''' System.Xaml's RootNamespaceAttribute to the assembly, so this test leaves them out.
+    ''' </summary>
+    <Fact>
+    Public Sub DemoModeListsTheSampleVoteFiles()
+        Dim Votes As New PelveTec.VoteClass
+        Dim Samples As List(Of String) = Controller.VoteFileList()
+
+        Assert.True(Controller.IsDemoMode())
+        Assert.NotEmpty(Samples)
+        For Each Name As String In Samples
+            Votes.VoteFile = Name
+            Assert.Equal(Name, Votes.VoteFile)
+        Next
+    End Sub
 End Class
