@@ -93,8 +93,9 @@ Public Class FinalResults
                 ' Players To show must have draws checked
                 total = TotalScreens
                 Dim IsDraw As Boolean = False
-                ' Capped to the player count so the ElementAt calls below stay in range.
-                If total > Leaderboard.Count Then
+                ' Capped to the player count so the ElementAt calls below stay in range. All (0)
+                ' shows every player.
+                If total > Leaderboard.Count Or total < 1 Then
                     Console.WriteLine("Total Screens (" & total & ") greater then total players (" & Leaderboard.Count & "). Adjusting Total Screens to " & Leaderboard.Count)
                     TotalScreens = Leaderboard.Count
                     total = Leaderboard.Count

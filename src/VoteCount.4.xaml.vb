@@ -133,8 +133,8 @@ Partial Public Class VoteCount
                 ' Nothing and setting Text throws.
                 CurrentVoteCount = GridVotes.FindName("TextBlock" & i & "VotePlayerTotal")
 
-                ' If the number of visible votes is less than the current row being processed, add the total
-                If i < CurrentVoteVisible Then
+                ' A row already revealed (above the reveal index from the top, below it from the bottom) is in the leaderboard already
+                If (RevealFromTop And i < CurrentRevealIndex) Or (Not RevealFromTop And i > CurrentRevealIndex) Then
 
                     If Leaderboard.ContainsKey(CurrentMatchVotes.Keys(i)) = True Then
                         CurrentVoteCount.Text = Leaderboard.Item(CurrentMatchVotes.Keys(i))
