@@ -589,7 +589,9 @@ Public Class PresentationMainCC
         HyperlinkSelectPresentationVotes.FontWeight = FontWeights.Normal
         HyperlinkSelectPresentationSchedule.FontWeight = FontWeights.Normal
         HyperlinkSelectPresentationSlideGroup.FontWeight = FontWeights.Bold
-
+        ' A slide group does not depend on the vote file, so an invalid vote file does not block it.
+        TextBlockVoteFileInvalid.Visibility = Windows.Visibility.Hidden
+        ButtonStartPresentation.IsEnabled = True
 
         If ComboBoxCustomSlideGroupList.SelectedIndex > -1 Then
             TextBoxPresentationTitle.Text = CStr(TryCast(ComboBoxCustomSlideGroupList.SelectedValue, ComboBoxItem).Content)
@@ -611,6 +613,9 @@ Public Class PresentationMainCC
         HyperlinkSelectPresentationVotes.FontWeight = FontWeights.Normal
         HyperlinkSelectPresentationSlideGroup.FontWeight = FontWeights.Normal
         HyperlinkSelectPresentationSchedule.FontWeight = FontWeights.Bold
+        ' A schedule validates its own items, so an invalid vote file selected here does not block it.
+        TextBlockVoteFileInvalid.Visibility = Windows.Visibility.Hidden
+        ButtonStartPresentation.IsEnabled = True
 
         TextBoxPresentationTitle.Text = ""
         ' The title and start round are locked because the schedule path reads neither text box.
