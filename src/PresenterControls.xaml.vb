@@ -485,7 +485,7 @@ Public Class PresenterControls
                 ContentControlCustomSlideSample.Visibility = Visibility.Visible
                 ' When the slide content is hidden, a placeholder goes in row 0 across all four
                 ' columns. The video controls stay collapsed until ShowHiddenSlideContent runs.
-                If CurrentCustomSlideObject.IsSlideContentHidden() = True Then
+                If LinkedPresentation.CurrentCustomSlideObject.IsSlideContentHidden() = True Then
                     Dim NewTextBlockCustomSlideHiddenSlideContent As New TextBlock
                     NewTextBlockCustomSlideHiddenSlideContent.Text = "Slide Content Hidden"
                     NewTextBlockCustomSlideHiddenSlideContent.FontSize = 20
@@ -537,6 +537,8 @@ Public Class PresenterControls
                     TextBlockContinuePresentationText.Text = LinkedPresentation.TextBlockContinuePresentationText.Text
                 End If
             Else
+                GridMatchVotes.Children.Clear()
+                TextBlockContinuePresentationText.Text = LinkedPresentation.TextBlockContinuePresentationText.Text
                 WrapPanelCustomSlideVideoControls.Visibility = Visibility.Visible
             End If
         End If
