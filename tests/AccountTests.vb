@@ -1,7 +1,6 @@
 Imports System.Configuration
 Imports System.Net
 Imports Newtonsoft.Json
-Imports Xunit
 
 ''' <summary>
 ''' Sign-in, licence refresh, news and the latest version against the stand-in server (stubs/ApiStub).

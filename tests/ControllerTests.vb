@@ -1,5 +1,4 @@
 Imports System.IO
-Imports Xunit
 
 Public Class ControllerTests
     Private ReadOnly Controller As New PelveTec.Controller

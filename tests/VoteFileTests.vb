@@ -1,4 +1,3 @@
-Imports Xunit
 
 Public Class VoteFileTests
     Private ReadOnly Votes As New PelveTec.VoteClass
