@@ -407,6 +407,12 @@ Public Class EditFixture
 
     Private Sub UpdateVotes()
         If Not String.IsNullOrWhiteSpace(Division) Then
+            If Controller.IsDemoMode() Then
+                ' Demo mode shows the sample's fixture, as ModifyPlayerList does.
+                Dim demoFiles As Dictionary(Of String, String) = Controller.GetDemoVoteFileText(Division)
+                Votes.ValidateAndGetVotes(demoFiles.Item("VoteFileText"), demoFiles.Item("PlayerFileText"))
+                Return
+            End If
             ' Division is the file name without its extension.
             Votes.VoteFile = Controller.Preferences.ProjectFolderVotes & Division & ".csv"
             Votes.ValidateAndGetVotes("", "")
@@ -414,6 +420,8 @@ Public Class EditFixture
     End Sub
 
     Private Sub SaveVotes()
+        ' Demo mode writes nothing.
+        If Controller.IsDemoMode() Then UnsavedEdits = False : Return
         Dim FullPath As String = Controller.Preferences.ProjectFolderVotes & Division & ".csv"
         ' Opening the writer replaces the file's contents.
         Dim sw As New System.IO.StreamWriter(FullPath)

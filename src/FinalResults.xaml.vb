@@ -436,9 +436,9 @@ Public Class FinalResults
     Private Sub UpdatePresentationTitle(Optional LeaderboardIndex As Integer = -1)
         Dim f As String = ""
         If LeaderboardIndex > -1 Then
-            ' Uses the last digit of the 1-based position: 1 gives Champion, 2 Runner-Up, 3 "3rd
-            ' place", 4 "4th place".
-            Dim str As String = LeaderboardIndex.ToString.Substring(LeaderboardIndex.ToString.Count - 1)
+            ' Uses the whole 1-based position: 1 gives Champion, 2 Runner-Up, 3 "3rd place", 4 and
+            ' later "4th place", "11th place"...
+            Dim str As String = LeaderboardIndex.ToString
             If str = "1" Then
                 f = "Champion"
             ElseIf str = "2" Then

@@ -378,9 +378,9 @@ Public Class FinalResultsAnyRatio
     Private Sub UpdatePresentationTitle(Optional ByVal LeaderboardIndex As Integer = -1)
         Dim append_to_title As String = ""
         If LeaderboardIndex > -1 Then
-            ' The suffix comes from the last digit only: 22 gives "22nd place" and 4 gives "4th
-            ' place". The argument is a 1-based position, and -1 shows "Results".
-            Dim pos As String = LeaderboardIndex.ToString.Substring(LeaderboardIndex.ToString.Count - 1)
+            ' The suffix comes from the whole number: 2 gives "2nd place" and 4 or 12 "4th place",
+            ' "12th place". The argument is a 1-based position, and -1 shows "Results".
+            Dim pos As String = LeaderboardIndex.ToString
             If pos = "1" Then
                 append_to_title = "Winner"
             ElseIf pos = "2" Then

@@ -67,7 +67,7 @@ Partial Public Class FullLeaderboard2
         'Saves the list of players and their corresponding teams.
         PlayerTeams = New Dictionary(Of String, String)(PlayerTeamList)
 
-        'Copies the leaderboard and marks the players that are ineligible.
+        'Copies the leaderboard and marks the players that are ineligible, or leaves them out with HideIneligible.
         Leaderboard = New Dictionary(Of String, Double)(SetLeaderboard)
         ' This is the caller's own dictionary, not a copy, so later changes by the caller show
         ' here.
@@ -80,7 +80,7 @@ Partial Public Class FullLeaderboard2
             If Leaderboard.ContainsKey(Player) Then
                 ' Add comes before Remove so the votes are read while the old key still exists.
                 ' Add throws if a name ending in "**" is already present.
-                Leaderboard.Add(Player & "**", Leaderboard(Player))
+                If Not HideIneligible Then Leaderboard.Add(Player & "**", Leaderboard(Player))
                 Leaderboard.Remove(Player)
             End If
 

@@ -21,6 +21,8 @@ Partial Public Class Main2
 		Dim Response As LoginResponse = Await Controller.Auth.RefreshFromAPI(DisplayError)
 		RefreshLicenceDetails()
 		TextBlockLicenceRefreshMessage.Visibility = Visibility.Collapsed
+		' A refused or failed refresh tells why (a granted one sets status 200 from its body).
+		If DisplayError AndAlso Response.StatusCode <> 200 AndAlso Not String.IsNullOrEmpty(Response.Message) Then MessageBox.Show(Response.Message, "Licence")
 	End Sub
 
 	Dim Controller As New Controller
@@ -85,7 +87,7 @@ Partial Public Class Main2
 		For Each Folder In Enumerable.Reverse(Controller.Preferences.PreviousProjectFolderList)
 			If Not ComboBoxProjectFolder.Items.Contains(Folder) Then ComboBoxProjectFolder.Items.Add(Folder)
 		Next
-		ComboBoxProjectFolder.SelectedIndex = If(ComboBoxProjectFolder.Items.Count > 0, 0, -1)
+		ComboBoxProjectFolder.SelectedIndex = If(Controller.Preferences.ProjectFolder <> "", 0, -1)
 	End Sub
 
 	Private Sub ButtonBrowseProjectFolder_Click(sender As Object, e As RoutedEventArgs) Handles ButtonBrowseProjectFolder.Click
@@ -96,7 +98,7 @@ Partial Public Class Main2
 	End Sub
 
 	Private Sub ComboBoxProjectFolder_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles ComboBoxProjectFolder.SelectionChanged
-		If ComboBoxProjectFolder.SelectedIndex > 0 Then OpenProjectFolder(ComboBoxProjectFolder.SelectedItem)
+		If ComboBoxProjectFolder.SelectedIndex > -1 AndAlso ComboBoxProjectFolder.SelectedItem <> Controller.Preferences.ProjectFolder Then OpenProjectFolder(ComboBoxProjectFolder.SelectedItem)
 	End Sub
 
 	''' <summary>

@@ -780,6 +780,8 @@ Partial Public Class ModifyPlayerList
                             PlayerTeams.Add(newPlayerName, PlayerTeams.Item(playerName))
                             PlayerTeams.Remove(playerName)
                         End If
+                        ' The new name keeps an ineligible mark.
+                        If Votes.GetIneligiblePlayersList.Contains(playerName) Then Votes.RemovePlayerFromIneligibleList(playerName) : Votes.AddPlayerToIneligibleList(newPlayerName)
                         'update file
                         SavePlayerTeams()
                     End If

@@ -960,8 +960,8 @@ Public Class Preferences
 
     End Sub
     ''' <summary>
-    ''' Rebuilds the whole proj.config from memory. If the project folder is unset or missing, a
-    ''' message is shown and the rest of the file is still written, but with no ProjectFolder line.
+    ''' Rebuilds the whole proj.config from memory. If the project folder is missing, a message is
+    ''' shown; if it is unset or missing, the rest of the file is still written, but with no ProjectFolder line.
     ''' The next load then leaves the project folder unset.
     ''' </summary>
     Public Sub SaveAppDataPreferences()
@@ -976,7 +976,7 @@ Public Class Preferences
                 Controller.LogEvent("Preferences - SaveAppDataPreferences", ex.Message)
                 MessageBox.Show(ex.Message, "Error")
             End Try
-        Else
+        ElseIf Not String.IsNullOrEmpty(PrefProjectFolder) Then
             MessageBox.Show("Project Folder could not be set as it could not be found", "Error")
         End If
 

@@ -75,8 +75,9 @@ Public Class PresentationImages
     End Function
 
     ''' <summary>
-    ''' Fills the five group lists from the media folders and selects the stored groups, which fills
-    ''' the Temp lists. A stored group whose folder is gone falls back to "Default".
+    ''' Fills the five group lists from the media folders and selects the stored groups (the logo
+    ''' group kept as chosen), which fills the Temp lists. A group whose folder is gone falls back to
+    ''' "Default".
     ''' </summary>
     Public Sub UpdateImageGroupLists()
         Try
@@ -85,7 +86,7 @@ Public Class PresentationImages
             FillImageGroupList(ComboBoxImageGroupSponsor, Controller.Preferences.ProjectFolderMediaSponsor, Controller.Preferences.ImageGroupSponsor)
             FillImageGroupList(ComboBoxImageGroupPlayer, Controller.Preferences.ProjectFolderMediaPlayer, Controller.Preferences.ImageGroupPlayer)
             FillImageGroupList(ComboBoxImageGroupClubLogo, Controller.Preferences.ProjectFolderMediaClubLogo, Controller.Preferences.ImageGroupClubLogo)
-            FillImageGroupList(ComboBoxImageGroupLogo, Controller.Preferences.ProjectFolderMediaLogo, "Default")
+            FillImageGroupList(ComboBoxImageGroupLogo, Controller.Preferences.ProjectFolderMediaLogo, If(ComboBoxImageGroupLogo.SelectedItem, "Default"))
             Loading = False
             UpdateImageLists()
         Catch ex As Exception

@@ -34,6 +34,7 @@ Public Class PresentationMainCC
     Dim Presentation As New VoteCount(New List(Of Dictionary(Of String, String)))
 
     Dim TimerSecondScreenMessage As New DispatcherTimer
+    Dim OpenPresentations As Integer = 0
 
     Dim TutorialContent As New Tutorial(Nothing, False)
 
@@ -167,8 +168,10 @@ Public Class PresentationMainCC
 
     Private Sub ButtonStartPresentation_Click(sender As Object, e As EventArgs) Handles ButtonStartPresentation.Click
         Try
-            ' Pending preference changes are saved before the presentation is built.
+            ' Pending preference changes are saved before the presentation is built, and the
+            ' images are read again.
             CheckIfPreferencesChanged()
+            PresentationImagesContent.UpdateImageGroupLists()
 
             Dim LoadSuccess As Boolean = False
             If CurrentPresentationTypeSelected = "Votes" Then
@@ -377,8 +380,13 @@ Public Class PresentationMainCC
 
                 'show presenter buttons
                 ShowPresenterControls()
-                ' The Closed handler is attached to each new presentation window.
-                AddHandler Presentation.Closed, AddressOf HidePresenterControls
+                ' The Closed handler is attached to each new presentation window; the tab hides
+                ' when the last one open closes.
+                OpenPresentations += 1
+                AddHandler Presentation.Closed, Sub()
+                                                    OpenPresentations -= 1
+                                                    If OpenPresentations = 0 Then HidePresenterControls()
+                                                End Sub
                 PresenterControlsContent.AddActivePresentation(Presentation)
 
                 If Controller.Preferences.FullScreen Then
@@ -477,7 +485,8 @@ Public Class PresentationMainCC
                     TextBoxPresentationTitle.Text = CStr(TryCast(ComboBoxVoteFileList.SelectedValue, ComboBoxItem).Content)
                 End If
 
-                If VotesValidated Then
+                ' A slide group or schedule keeps Start as its own choice set it.
+                If VotesValidated Or CurrentPresentationTypeSelected <> "Votes" Then
                     TextBlockVoteFileInvalid.Visibility = System.Windows.Visibility.Hidden
                     ButtonStartPresentation.IsEnabled = True
                 Else
@@ -490,7 +499,7 @@ Public Class PresentationMainCC
                 PresentationImagesContent.SetFullTeamList = Votes.GetAllTeams
                 PresentationImagesContent.SetDivisionName = CStr(TryCast(ComboBoxVoteFileList.SelectedValue, ComboBoxItem).Content)
             Else
-                TextBoxPresentationTitle.Text = ""
+                If CurrentPresentationTypeSelected = "Votes" Then TextBoxPresentationTitle.Text = ""
                 Votes.ClearVotes()
             End If 'ComboBoxVoteFileList.SelectedIndex >= 0
         Else
@@ -528,6 +537,7 @@ Public Class PresentationMainCC
                 Main2.ShowTutorial("PresentationPreferences", True)
             End If
         ElseIf TabItemImages.IsSelected Then
+            PresentationImagesContent.UpdateImageGroupLists()
             If Controller.Preferences.ShowTutorialImages Then
                 Main2.ShowTutorial("Images", True)
             End If

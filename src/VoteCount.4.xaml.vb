@@ -117,13 +117,10 @@ Partial Public Class VoteCount
 
         ' Toggle the visibility of the vote counts currently displayed
 
-        If VoteTotalsHidden = True Or OverwriteState = "Show" Then
+        If (VoteTotalsHidden = True And OverwriteState <> "Hide") Or OverwriteState = "Show" Then
 
             ' Show vote totals
             VoteTotalsHidden = False
-
-            ' Setup the placeholders for the number of votes for this match
-            CurrentMatchVotes = RoundVotes.Values(CurrentMatch)
 
             Dim CurrentVoteCount As TextBlock
 
@@ -165,8 +162,7 @@ Partial Public Class VoteCount
 
             VoteTotalsHidden = True
 
-            ' Get the totals for the current match and blank away the number of votes
-            CurrentMatchVotes = RoundVotes.Values(CurrentMatch)
+            ' Blank away the number of votes of the current match
 
             Dim CurrentVoteCounts As TextBlock
 

@@ -199,7 +199,7 @@ Partial Public Class VoteCount
     Private Sub ButtonFullLeaderboard_Click(sender As Object, e As RoutedEventArgs) Handles ButtonFullLeaderboard.Click, ButtonFinalResultsFullLeaderboard.Click, HyperlinkCloseFullLeaderboard.Click
         If AutoRunActive = True And CalledByButton = True Then DisableAutoRun()
         If FullLeaderboardActive = False Then
-            FullLeaderboardContent = New FullLeaderboard2(Leaderboard, PlayerTeamList, ClubLogoImageList, Votes.GetIneligiblePlayersList, Controller.Preferences.FinalResultsHideIneligibleOnFullLeaderboard, True)
+            FullLeaderboardContent = New FullLeaderboard2(Leaderboard, PlayerTeamList, ClubLogoImageList, Votes.GetIneligiblePlayersList, Controller.Preferences.FinalResultsHideIneligibleOnFullLeaderboard AndAlso FinalResultsScreenActive, True)
             ContentControlFullLeaderboard.Content = FullLeaderboardContent
             DockPanelFullLeaderboard.Visibility = Visibility.Visible
             ' As ToggleButtonVisibility: no close link over the final results or while buttons are hidden.

@@ -124,7 +124,7 @@ Partial Public Class VoteCountMultiViewbox
     Public Sub ToggleVoteTotalsVisibility(Optional OverwriteState As String = "")
         ' When totals are already hidden this branch runs whatever OverwriteState is, so passing
         ' "Hide" shows them. Only "Show" forces a direction.
-        If VoteTotalsHidden = True Or OverwriteState = "Show" Then                        'If banner is currently hidden, show it
+        If (VoteTotalsHidden = True And OverwriteState <> "Hide") Or OverwriteState = "Show" Then                        'If banner is currently hidden, show it
             VoteTotalsHidden = False
 
             Dim TextBlockToShow As TextBlock

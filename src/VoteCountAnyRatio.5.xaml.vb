@@ -132,7 +132,7 @@ Partial Public Class VoteCountAnyRatio
 
     Public Sub ToggleVoteTotalsVisibility(Optional OverwriteState As String = "")
         ' "Show" forces the totals on. Any other value flips the current state.
-        If VoteTotalsHidden = True Or OverwriteState = "Show" Then
+        If (VoteTotalsHidden = True And OverwriteState <> "Hide") Or OverwriteState = "Show" Then
             VoteTotalsHidden = False
             CurrentMatchVotes = RoundVotes.Values(CurrentMatch)
 

@@ -204,7 +204,7 @@ Partial Public Class VoteCountAnyRatio
                 DisableAutoRun()
             End If
             If FullLeaderboardActive = False Then
-                FullLeaderboardContent = New FullLeaderboard2(Leaderboard, PlayerTeamList, ClubLogoImageList, Votes.GetIneligiblePlayersList(), Controller.Preferences.FinalResultsHideIneligibleOnFullLeaderboard, True)
+                FullLeaderboardContent = New FullLeaderboard2(Leaderboard, PlayerTeamList, ClubLogoImageList, Votes.GetIneligiblePlayersList(), Controller.Preferences.FinalResultsHideIneligibleOnFullLeaderboard AndAlso FinalResultsScreenActive, True)
                 ContentControlFullLeaderboard.Content = FullLeaderboardContent
                 DockPanelFullLeaderboard.Visibility = Visibility.Visible
                 FullLeaderboardActive = True

@@ -727,7 +727,7 @@ Partial Public Class VoteCountMultiViewbox
                 ContentControlFullLeaderboard.Content = Nothing
                 FullLeaderboardActive = False
             ElseIf sender.IsEnabled Then
-                FullLeaderboardContent = New FullLeaderboard2(Leaderboard, PlayerTeamList, ClubLogoImageList, Votes.GetIneligiblePlayersList(), Controller.Preferences.FinalResultsHideIneligibleOnFullLeaderboard, True)
+                FullLeaderboardContent = New FullLeaderboard2(Leaderboard, PlayerTeamList, ClubLogoImageList, Votes.GetIneligiblePlayersList(), Controller.Preferences.FinalResultsHideIneligibleOnFullLeaderboard AndAlso FinalResultsScreenActive, True)
                 ContentControlFullLeaderboard.Content = FullLeaderboardContent
                 DockPanelFullLeaderboard.Visibility = Visibility.Visible
                 ' With animations the panel (docked to the bottom) slides up over the votes.
