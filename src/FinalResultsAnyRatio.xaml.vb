@@ -73,10 +73,10 @@ Public Class FinalResultsAnyRatio
             If Controller.Preferences().FinalResultsMultiScreen Then
                 TotalScreens = Controller.Preferences().FinalResultsPlayersToShow
 
-                ' if totalscreens > total players, set it to be total players
+                ' if totalscreens > total players, or All (0), set it to be total players
                 Dim total_screens_original As Integer = TotalScreens
                 Dim adjusted_total_screens As Boolean = False
-                If TotalScreens > Leaderboard.Count Then
+                If TotalScreens > Leaderboard.Count Or TotalScreens < 1 Then
                     Console.WriteLine("Total Screens (" & total_screens_original & ") greater then total players (" & Leaderboard.Count & "). Adjusting Total Screens to " & Leaderboard.Count)
                     TotalScreens = Leaderboard.Count
                     total_screens_original = Leaderboard.Count
@@ -355,7 +355,7 @@ Public Class FinalResultsAnyRatio
             ' show reach here and show both as equal players.
             Select Case NumToDisplay
                 Case 1
-                    If Leaderboard.ElementAt(0).Value <> Leaderboard.ElementAt(1).Value Then
+                    If Leaderboard.Count = 1 OrElse Leaderboard.ElementAt(0).Value <> Leaderboard.ElementAt(1).Value Then
                         ShowSinglePlayer(0)
                     Else
                         ShowEqualPlayers(0, 1)

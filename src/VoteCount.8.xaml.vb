@@ -122,8 +122,8 @@ Partial Public Class VoteCountMultiViewbox
 
 #Region "Active VoteCount Toggles"
     Public Sub ToggleVoteTotalsVisibility(Optional OverwriteState As String = "")
-        ' When totals are already hidden this branch runs whatever OverwriteState is, so passing
-        ' "Hide" shows them. Only "Show" forces a direction.
+        ' "Show" forces the totals on and "Hide" keeps hidden totals hidden. Any other value flips
+        ' the current state.
         If (VoteTotalsHidden = True And OverwriteState <> "Hide") Or OverwriteState = "Show" Then                        'If banner is currently hidden, show it
             VoteTotalsHidden = False
 
@@ -138,10 +138,11 @@ Partial Public Class VoteCountMultiViewbox
                 ' FindName returns Nothing, setting Text throws.
                 TextBlockToShow = GridVotes.FindName("TextBlock" & CurrentTextBlock & "VotePlayerTotal")
 
-                ' Rows below CurrentVoteVisible show only the stored Leaderboard figure. Rows at
-                ' or above it add this match's votes to that figure. For example, a Leaderboard
-                ' value of 12 with 3 match votes shows 12 below the mark and 15 at or above it.
-                If CurrentTextBlock < CurrentVoteVisible Then        'If the row has been defined as visible, display it
+                ' Rows already revealed (above the reveal index from the top, below it from the
+                ' bottom) show only the stored Leaderboard figure. The others add this match's
+                ' votes to that figure. For example, a Leaderboard value of 12 with 3 match votes
+                ' shows 12 on a revealed row and 15 on another.
+                If (RevealFromTop And CurrentTextBlock < CurrentRevealIndex) Or (Not RevealFromTop And CurrentTextBlock > CurrentRevealIndex) Then        'If the row has been revealed, display it
                     If Leaderboard.ContainsKey(CurrentMatchVotes.Keys.ElementAtOrDefault(CurrentTextBlock)) Then
                         TextBlockToShow.Text = Leaderboard(CurrentMatchVotes.Keys.ElementAtOrDefault(CurrentTextBlock))   'Special case since initial votes are stored in .Leaderboard
                     Else

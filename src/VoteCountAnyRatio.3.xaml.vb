@@ -259,6 +259,8 @@ Partial Public Class VoteCountAnyRatio
                 DockPanelFinalResults.Visibility = Windows.Visibility.Collapsed
                 ViewboxFinalResultsButtons.Visibility = Windows.Visibility.Collapsed
                 ContentControlFinalResults.Content = Nothing
+                ' Continue disables the leaderboard button on the way to the final results.
+                ButtonFullLeaderboard.IsEnabled = True
             End If
 
 

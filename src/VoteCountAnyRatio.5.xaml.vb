@@ -131,7 +131,8 @@ Partial Public Class VoteCountAnyRatio
 #Region "Toggle Visibility"
 
     Public Sub ToggleVoteTotalsVisibility(Optional OverwriteState As String = "")
-        ' "Show" forces the totals on. Any other value flips the current state.
+        ' "Show" forces the totals on and "Hide" keeps hidden totals hidden. Any other value flips
+        ' the current state.
         If (VoteTotalsHidden = True And OverwriteState <> "Hide") Or OverwriteState = "Show" Then
             VoteTotalsHidden = False
             CurrentMatchVotes = RoundVotes.Values(CurrentMatch)
@@ -143,10 +144,11 @@ Partial Public Class VoteCountAnyRatio
                 ' finds none it returns Nothing, and setting Text then throws.
                 Dim VoteTotal As TextBlock = GridVotes.FindName("TextBlock" & VoteCounter & "VotePlayerTotal")
 
-                ' Rows before CurrentVoteVisible show the leaderboard total as it stands. Rows not
-                ' yet revealed show the leaderboard total plus this match's votes. A player
-                ' missing from the leaderboard shows only this match's votes.
-                If VoteCounter < CurrentVoteVisible Then
+                ' Rows already revealed (above the reveal index from the top, below it from the
+                ' bottom) show the leaderboard total as it stands. Rows not yet revealed show the
+                ' leaderboard total plus this match's votes. A player missing from the leaderboard
+                ' shows only this match's votes.
+                If (RevealFromTop And VoteCounter < CurrentRevealIndex) Or (Not RevealFromTop And VoteCounter > CurrentRevealIndex) Then
                     If Leaderboard.ContainsKey(CurrentMatchVotes.Keys(VoteCounter)) = True Then
                         VoteTotal.Text = Leaderboard(CurrentMatchVotes.Keys(VoteCounter))
                     Else

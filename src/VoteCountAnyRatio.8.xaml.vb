@@ -143,7 +143,7 @@ Partial Public Class VoteCountAnyRatio
         'Hidden totals keep the leaderboard empty (ToggleVoteTotalsVisibility)
         If VoteTotalsHidden Then Exit Sub
 
-        Dim TopPlayers As List(Of KeyValuePair(Of String, Double)) = Leaderboard.OrderByDescending(Function(Player) Player.Value).ToList()
+        Dim TopPlayers As List(Of KeyValuePair(Of String, Double)) = Leaderboard.OrderBy(Function(Player) Player.Key).OrderByDescending(Function(Player) Player.Value).ToList()
         If PlayerImageList.Count > 0 And Controller.Preferences.PlayerImagesLeaderboards Then
             ColumnDefinitionLeaderboardPlayerImage.Width = New GridLength(0.2, GridUnitType.Star)
         Else
@@ -238,7 +238,7 @@ Partial Public Class VoteCountAnyRatio
             BackgroundImage = BackgroundImageLocationList(ScheduleIndex)(0)
         End If
         'Ineligible players take no place in the results, which are read highest total first
-        Dim FinalLeaderboard As Dictionary(Of String, Double) = Votes.StripIneligiblePlayers(Leaderboard).OrderByDescending(Function(Player) Player.Value).ToDictionary(Function(Player) Player.Key, Function(Player) Player.Value)
+        Dim FinalLeaderboard As Dictionary(Of String, Double) = Votes.StripIneligiblePlayers(Leaderboard).OrderBy(Function(Player) Player.Key).OrderByDescending(Function(Player) Player.Value).ToDictionary(Function(Player) Player.Key, Function(Player) Player.Value)
 
         FinalResultsScreenObject = New FinalResultsAnyRatio(PresentationTitle, Schedule(ScheduleIndex)("VoteFileName"), FinalLeaderboard, PlayerImageList, PlayerTeamList, ClubLogoImageList, BackgroundImage)
         ContentControlFinalResults.Content = FinalResultsScreenObject

@@ -210,6 +210,8 @@ Partial Public Class VoteCountMultiViewbox
             If FullLeaderboardActive = True Then ButtonFullLeaderboard.RaiseEvent(New RoutedEventArgs(Primitives.ButtonBase.ClickEvent))
 
             If FinalResultsScreenActive = True Then FinalResultsScreenActive = False : DockPanelFinalResults.Visibility = Visibility.Collapsed : ViewboxFinalResultsButtons.Visibility = Visibility.Collapsed : ContentControlFinalResults.Content = Nothing
+            ' Continue disables the leaderboard button on the way to the final results.
+            ButtonFullLeaderboard.IsEnabled = True
 
             If ButtonsHidden Then ToggleButtonVisibility("Hide") Else ToggleButtonVisibility("Show")
 
@@ -402,6 +404,10 @@ Partial Public Class VoteCountMultiViewbox
 
                         GridVotes.RowDefinitions.RemoveAt(1)
 
+                    Next
+                    ' The elements of the rows an earlier call built go with their rows.
+                    For Each OldRowElement As UIElement In GridVotes.Children.OfType(Of UIElement)().Where(Function(Element) Grid.GetRow(Element) > 0).ToList()
+                        GridVotes.Children.Remove(OldRowElement)
                     Next
 
                     ' Rows 1 to MaxVoteGetters - 1 are built here, so together with row 0 the grid

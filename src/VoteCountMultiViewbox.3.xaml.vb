@@ -334,7 +334,7 @@ Partial Public Class VoteCountMultiViewbox
     Private Sub TextBoxRound_TextChanged(sender As Object, e As EventArgs) Handles TextBoxRound.TextChanged
         Try
             If IsNumeric(sender.Text) Then
-                If RoundNames.Contains(sender.Text) And AllVotesByRound(sender.Text).Count > 0 Then
+                If RoundNames.Contains(sender.Text) AndAlso AllVotesByRound(sender.Text).Count > 0 Then
                     Dim Round As Integer = sender.Text
 
                     CurrentRound = Round
