@@ -485,7 +485,7 @@ Public Class PresentationMainCC
                     TextBoxPresentationTitle.Text = CStr(TryCast(ComboBoxVoteFileList.SelectedValue, ComboBoxItem).Content)
                 End If
 
-                ' A slide group or schedule keeps Start as its own choice set it.
+                ' A slide group or schedule keeps Start enabled, as choosing it left it.
                 If VotesValidated Or CurrentPresentationTypeSelected <> "Votes" Then
                     TextBlockVoteFileInvalid.Visibility = System.Windows.Visibility.Hidden
                     ButtonStartPresentation.IsEnabled = True
