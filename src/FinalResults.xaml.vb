@@ -436,14 +436,19 @@ Public Class FinalResults
     Private Sub UpdatePresentationTitle(Optional LeaderboardIndex As Integer = -1)
         Dim f As String = ""
         If LeaderboardIndex > -1 Then
-            ' Uses the whole 1-based position: 1 gives Champion, 2 Runner-Up, 3 "3rd place", 4 and
-            ' later "4th place", "11th place"...
+            ' Uses the whole 1-based position: 1 gives Champion, 2 Runner-Up; others take the suffix of
+            ' their last digit ("3rd", "21st", "22nd place"), and 11 to 13 take "th" ("11th place").
             Dim str As String = LeaderboardIndex.ToString
+            Dim last As String = If(LeaderboardIndex Mod 100 \ 10 = 1, "", str.Substring(str.Length - 1))
             If str = "1" Then
                 f = "Champion"
             ElseIf str = "2" Then
                 f = "Runner-Up"
-            ElseIf str = "3" Then
+            ElseIf last = "1" Then
+                f = LeaderboardIndex & "st place"
+            ElseIf last = "2" Then
+                f = LeaderboardIndex & "nd place"
+            ElseIf last = "3" Then
                 f = LeaderboardIndex & "rd place"
             Else
                 f = LeaderboardIndex & "th place"

@@ -378,14 +378,17 @@ Public Class FinalResultsAnyRatio
     Private Sub UpdatePresentationTitle(Optional ByVal LeaderboardIndex As Integer = -1)
         Dim append_to_title As String = ""
         If LeaderboardIndex > -1 Then
-            ' The suffix comes from the whole number: 2 gives "2nd place" and 4 or 12 "4th place",
-            ' "12th place". The argument is a 1-based position, and -1 shows "Results".
+            ' The suffix comes from the last digit: 2 and 22 give "2nd place", "22nd place", 4 "4th place",
+            ' and 11 to 13 take "th" ("12th place"). The argument is a 1-based position, and -1 shows "Results".
             Dim pos As String = LeaderboardIndex.ToString
+            Dim last As String = If(LeaderboardIndex Mod 100 \ 10 = 1, "", pos.Substring(pos.Length - 1))
             If pos = "1" Then
                 append_to_title = "Winner"
-            ElseIf pos = "2" Then
+            ElseIf last = "1" Then
+                append_to_title = LeaderboardIndex & "st place"
+            ElseIf last = "2" Then
                 append_to_title = LeaderboardIndex & "nd place"
-            ElseIf pos = "3" Then
+            ElseIf last = "3" Then
                 append_to_title = LeaderboardIndex & "rd place"
             Else
                 append_to_title = LeaderboardIndex & "th place"

@@ -129,9 +129,6 @@ Partial Public Class VoteCountMultiViewbox
 
             Dim TextBlockToShow As TextBlock
 
-            ' An out-of-range CurrentMatch gives Nothing here, and the Count below then throws.
-            CurrentMatchVotes = RoundVotes.Values.ElementAtOrDefault(CurrentMatch)            'Updates based on new round/match combination
-
             For CurrentTextBlock = 0 To CurrentMatchVotes.Count - 1                           'Shows the votes to date (if they were earlier hidden) for every row dependant on the number visible by default
 
                 ' Each row needs a named element "TextBlock<n>VotePlayerTotal" in GridVotes. If
@@ -172,8 +169,6 @@ Partial Public Class VoteCountMultiViewbox
             VoteTotalsHidden = True
 
             Dim TextBlockToHide As TextBlock
-
-            CurrentMatchVotes = RoundVotes.Values.ElementAtOrDefault(CurrentMatch)            'Updates based on new round/match combination
 
             For CurrentTextBlock = 0 To CurrentMatchVotes.Count - 1                              'Hides vote totals by clearing the text of every row
 

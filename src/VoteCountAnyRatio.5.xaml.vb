@@ -135,7 +135,6 @@ Partial Public Class VoteCountAnyRatio
         ' the current state.
         If (VoteTotalsHidden = True And OverwriteState <> "Hide") Or OverwriteState = "Show" Then
             VoteTotalsHidden = False
-            CurrentMatchVotes = RoundVotes.Values(CurrentMatch)
 
             Dim VoteCounter As Integer
             For VoteCounter = 0 To 0 + CurrentMatchVotes.Count - 1
@@ -172,8 +171,6 @@ Partial Public Class VoteCountAnyRatio
             UpdateLeaderboard(True)
         Else
             VoteTotalsHidden = True
-
-            CurrentMatchVotes = RoundVotes.Values(CurrentMatch)
 
             Dim VoteCounter As Integer
             For VoteCounter = 0 To 0 + CurrentMatchVotes.Count - 1
