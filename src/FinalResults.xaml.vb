@@ -439,7 +439,7 @@ Public Class FinalResults
             ' Uses the whole 1-based position: 1 gives Champion, 2 Runner-Up; others take the suffix of
             ' their last digit ("3rd", "21st", "22nd place"), and 11 to 13 take "th" ("11th place").
             Dim str As String = LeaderboardIndex.ToString
-            Dim last As String = If(LeaderboardIndex Mod 100 \ 10 = 1, "", str.Substring(str.Length - 1))
+            Dim last As String = If((LeaderboardIndex Mod 100) \ 10 = 1, "", str.Substring(str.Length - 1))
             If str = "1" Then
                 f = "Champion"
             ElseIf str = "2" Then

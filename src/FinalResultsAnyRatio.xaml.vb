@@ -381,7 +381,7 @@ Public Class FinalResultsAnyRatio
             ' The suffix comes from the last digit: 2 and 22 give "2nd place", "22nd place", 4 "4th place",
             ' and 11 to 13 take "th" ("12th place"). The argument is a 1-based position, and -1 shows "Results".
             Dim pos As String = LeaderboardIndex.ToString
-            Dim last As String = If(LeaderboardIndex Mod 100 \ 10 = 1, "", pos.Substring(pos.Length - 1))
+            Dim last As String = If((LeaderboardIndex Mod 100) \ 10 = 1, "", pos.Substring(pos.Length - 1))
             If pos = "1" Then
                 append_to_title = "Winner"
             ElseIf last = "1" Then
