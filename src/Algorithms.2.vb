@@ -207,7 +207,7 @@ Partial Public Class Algorithms
                         Return New Dictionary(Of String, Double) From {
                         {TopScorer.Key, TopScorer.Value},
                         {SecondPlacePlayer.Key, SecondPlacePlayer.Value},
-                        {PlayerLevelTotalOfSingleCompetition(PlayersContinued.Item(0).First.Key), PlayerLevelTotalOfSingleCompetition(PlayersContinued.Item(0).First.Key)}
+                        {PlayersContinued.Item(0).First.Key, PlayerLevelTotalOfSingleCompetition(PlayersContinued.Item(0).First.Key)}
                     }
                     Else
                         ' Get highest of equals
@@ -294,7 +294,7 @@ Partial Public Class Algorithms
                     Case 1
                         Return New Dictionary(Of String, Double) From {
                            {TopScorer.Key, TopScorer.Value},
-                           {SecondPlacePlayers.Keys.ToList(0), PlayerLevelTotalOfSingleRound(SecondPlacePlayers.Keys(0))}
+                           {SecondPlacePlayers.Keys.ToList(0), PlayerLevelTotalOfSingleGame(SecondPlacePlayers.Keys(0))}
                         }
                     Case Else
                         Dim SecondPlacePlayer As Dictionary(Of String, Double) = PlayersHighestResultSingleGame(SecondPlacePlayers.Keys.ToList)
@@ -342,7 +342,7 @@ Partial Public Class Algorithms
                         Return New Dictionary(Of String, Double) From {
                         {TopScorer.Key, TopScorer.Value},
                         {SecondPlacePlayer.Key, SecondPlacePlayer.Value},
-                        {PlayerLevelTotalOfSingleGame(PlayersContinued.Item(0).First.Key), PlayerLevelTotalOfSingleGame(PlayersContinued.Item(0).First.Key)}
+                        {PlayersContinued.Item(0).First.Key, PlayerLevelTotalOfSingleGame(PlayersContinued.Item(0).First.Key)}
                     }
                     Else
                         ' Get highest of equals
@@ -476,7 +476,7 @@ Partial Public Class Algorithms
                         Return New Dictionary(Of String, Double) From {
                         {TopScorer.Key, TopScorer.Value},
                         {SecondPlacePlayer.Key, SecondPlacePlayer.Value},
-                        {PlayerLevelTotalOfSingleRoundVoteType(PlayersContinued.Item(0).First.Key, VoteType), PlayerLevelTotalOfSingleRoundVoteType(PlayersContinued.Item(0).First.Key, VoteType)}
+                        {PlayersContinued.Item(0).First.Key, PlayerLevelTotalOfSingleRoundVoteType(PlayersContinued.Item(0).First.Key, VoteType)}
                     }
                     Else
                         ' Get highest of equals
