@@ -181,6 +181,7 @@ Public Class Archives
             End If
 
             If doRestore = True Then
+                Dim RestoreFailed As Boolean = False
                 For Each VoteFile In SelectedArchiveVoteFiles
                     ' Each file has its own Try, so a failed copy is logged and the remaining
                     ' files are still attempted.
@@ -194,6 +195,7 @@ Public Class Archives
                             File.Copy(SourceFile.Replace(".csv", Controller.Preferences.PlayerTeamsFileAddition & ".csv"), DestFile.Replace(".csv", Controller.Preferences.PlayerTeamsFileAddition & ".csv"), True)
                         End If
                     Catch ex As Exception
+                        RestoreFailed = True
                         Controller.LogEvent("RestoreArchive - Restoring", ex)
                         MessageBox.Show("Error: " & ex.Message, "Error")
                     End Try
@@ -201,7 +203,7 @@ Public Class Archives
 
                 UpdateArchiveVoteFileList()
 
-                MessageBox.Show("The archived file has been successfully restored and can now be accessed from within the program.", "Archive Restored")
+                If Not RestoreFailed Then MessageBox.Show("The archived file has been successfully restored and can now be accessed from within the program.", "Archive Restored")
             Else
                 MessageBox.Show("No files have been affected", "Restore Cancelled")
             End If
