@@ -226,7 +226,7 @@ Public Class CustomSlideTemplate
 
                     ' Set the Text Width for loading the Slide
                     If GlobalTextElements(i).Text.Count > 1400 Then
-                        GlobalTextElements(i).Width = 50
+                        GlobalTextElements(i).Width = 500
                     ElseIf GlobalTextElements(i).Text.Count > 500 Then
                         GlobalTextElements(i).Width = 350
                     ElseIf GlobalTextElements(i).Text.Count > 300 Then
