@@ -29,6 +29,7 @@ Public Class CustomSlideTemplateNew
     End Sub
 
     Public Sub UpdateCustomSlideManually(TextElements As List(Of String), ImageElements As List(Of String), SlideTitle As String, FullScreen As Boolean, ImageFillType As String, Optional Colourise As Boolean = False)
+        Me.SlideTitle = SlideTitle
         If Colourise Then ApplyCustomColours()
 
         ' Slides supplied directly never show a heading.
