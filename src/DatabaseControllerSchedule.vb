@@ -643,8 +643,8 @@ Public Class DatabaseControllerSchedule
         Dim DBResult As New List(Of Dictionary(Of String, String))
 
         Dim SCon As New SQLiteConnection
-        Dim SCmd As SQLiteCommand
-        Dim SRead As SQLiteDataReader
+        Dim SCmd As SQLiteCommand = Nothing
+        Dim SRead As SQLiteDataReader = Nothing
         Dim STempRow As Dictionary(Of String, String)
 
         Try
@@ -688,6 +688,8 @@ Public Class DatabaseControllerSchedule
             End While
 
             'Close connection
+            SRead.Close()
+            SCmd.Dispose()
             SCon.Close()
 
             'return list
@@ -695,6 +697,8 @@ Public Class DatabaseControllerSchedule
 
         Catch w As Exception
             ' On error the rows read so far are returned, which may be none.
+            If SRead IsNot Nothing Then SRead.Close()
+            If SCmd IsNot Nothing Then SCmd.Dispose()
             SCon.Close()
             Controller.LogEvent("DatabaseControllerSchedule - DBQuerySelect", w)
             MessageBox.Show(w.Message, "Error")
@@ -714,7 +718,7 @@ Public Class DatabaseControllerSchedule
         Dim RowID As Integer = -1
         Dim SCon As New SQLiteConnection
         Dim ParID As Integer
-        Dim SCmd As SQLiteCommand
+        Dim SCmd As SQLiteCommand = Nothing
         Dim ParInput As String
 
         Try
@@ -742,12 +746,14 @@ Public Class DatabaseControllerSchedule
             End If
 
             'Close and return row id
+            SCmd.Dispose()
             SCon.Close()
             Return RowID
 
         Catch w As Exception
             Controller.LogEvent("DatabaseControllerSchedule - DBQueryInsert", w)
             MessageBox.Show(w.Message, "Error")
+            If SCmd IsNot Nothing Then SCmd.Dispose()
             SCon.Close()
             Return RowID
         End Try
@@ -766,7 +772,7 @@ Public Class DatabaseControllerSchedule
         Dim RowsAffected As Integer = -1
         Dim SCon As New SQLiteConnection
         Dim ParID As Integer
-        Dim SCmd As SQLiteCommand
+        Dim SCmd As SQLiteCommand = Nothing
         Dim ParInput As String
 
         Try
@@ -789,12 +795,14 @@ Public Class DatabaseControllerSchedule
             RowsAffected = SCmd.ExecuteNonQuery()
 
             'Close and return
+            SCmd.Dispose()
             SCon.Close()
             Return RowsAffected
 
         Catch w As Exception
             Controller.LogEvent("DatabaseControllerSchedule - DBQueryNonReturn", w)
             MessageBox.Show(w.Message, "Error")
+            If SCmd IsNot Nothing Then SCmd.Dispose()
             SCon.Close()
             Return RowsAffected
         End Try
