@@ -203,6 +203,7 @@ Public Class EditFixture
                 TextBoxMatchName.Background = Brushes.White
                 TextBoxMatchName.Focus()
                 TextBoxMatchName.SelectAll()
+                MatchNameBeingEdited = True
 
             End If
         Catch ex As Exception
@@ -424,8 +425,9 @@ Public Class EditFixture
         If Controller.IsDemoMode() Then UnsavedEdits = False : Return
         Dim FullPath As String = Controller.Preferences.ProjectFolderVotes & Division & ".csv"
         ' Opening the writer replaces the file's contents.
-        Dim sw As New System.IO.StreamWriter(FullPath)
+        Dim sw As System.IO.StreamWriter = Nothing
         Try
+            sw = New System.IO.StreamWriter(FullPath)
             For Each line As String() In FullVotes
                 ' Entries with a blank match name are dropped. A match added but never named is
                 ' not saved.
@@ -438,7 +440,7 @@ Public Class EditFixture
             UnsavedEdits = False
             sw.Close()
         Catch ex As Exception
-            sw.Close()
+            If sw IsNot Nothing Then sw.Close()
             Controller.LogEvent("EditFixture - SaveVotes", ex)
             MessageBox.Show("Error: " & ex.Message, "Error")
         End Try
@@ -453,9 +455,10 @@ Public Class EditFixture
     Private Sub EditFixture_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
         Try
             If UnsavedEdits = True Then
-                ' Answering No discards the edits. The window closes either way.
+                ' Answering No discards the edits. A failed save keeps the window open.
                 If MessageBox.Show("Would you like to save your changes?", "Exit", MessageBoxButton.YesNo) = MessageBoxResult.Yes Then
                     SaveVotes()
+                    If UnsavedEdits = True Then e.Cancel = True
                 End If
             End If
         Catch ex As Exception
@@ -465,6 +468,7 @@ Public Class EditFixture
     End Sub
 
     Private Sub ButtonAddRound_Click(sender As Object, e As RoutedEventArgs) Handles ButtonAddRound.Click
+        If FullVotes Is Nothing Then Exit Sub
         If MessageBox.Show("Create Round " & TotalRounds + 1 & "?", "Confirm", MessageBoxButton.YesNo) = MessageBoxResult.Yes Then
             ' The new round is appended at the end, which keeps its number in the last entry where
             ' UpdateRoundComboBox reads the round count. The placeholder name is non-blank, so the
