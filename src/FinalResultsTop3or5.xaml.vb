@@ -47,8 +47,8 @@ Public Class FInalResultsTop3or5
         ' ElementAt. The caller must add players highest score first, because entry 0 is always
         ' treated as the winner.
         If Leaderboard.Count >= 1 Then
-            ' NoImagesExist is set True when at least one of the first three players has an entry
-            ' in PLayerImageList. A True value keeps the photo columns open.
+            ' NoImagesExist is set True when at least one of the first three players, or the fourth
+            ' after a tie, has an entry in PLayerImageList. A True value keeps the photo columns open.
             If PLayerImageList.ContainsKey(Leaderboard.ElementAt(0).Key) Then
                 NoImagesExist = True
             End If
@@ -60,6 +60,11 @@ Public Class FInalResultsTop3or5
         End If
         If Leaderboard.Count >= 3 Then
             If PLayerImageList.ContainsKey(Leaderboard.ElementAt(2).Key) Then
+                NoImagesExist = True
+            End If
+        End If
+        If Leaderboard.Count >= 4 AndAlso Leaderboard.ElementAt(0).Value = Leaderboard.ElementAt(1).Value Then
+            If PLayerImageList.ContainsKey(Leaderboard.ElementAt(3).Key) Then
                 NoImagesExist = True
             End If
         End If
@@ -193,7 +198,7 @@ Public Class FInalResultsTop3or5
         Dim NoImagesExist As Boolean = False
         Dim NoLogosExist As Boolean = False
 
-        ' Only entries 2 to 5 are checked here, since these decide the runners-up photo columns.
+        ' Only entries 2 to 5, and entry 6 after a tie, are checked here, since these decide the runners-up photo columns.
         ' The winner's photo column is handled on its own at the winner step.
         If Leaderboard.Count >= 2 Then
             If PLayerImageList.ContainsKey(Leaderboard.ElementAt(1).Key) Then
@@ -212,6 +217,11 @@ Public Class FInalResultsTop3or5
         End If
         If Leaderboard.Count >= 5 Then
             If PLayerImageList.ContainsKey(Leaderboard.ElementAt(4).Key) Then
+                NoImagesExist = True
+            End If
+        End If
+        If Leaderboard.Count >= 6 AndAlso Leaderboard.ElementAt(0).Value = Leaderboard.ElementAt(1).Value Then
+            If PLayerImageList.ContainsKey(Leaderboard.ElementAt(5).Key) Then
                 NoImagesExist = True
             End If
         End If
@@ -243,9 +253,9 @@ Public Class FInalResultsTop3or5
             TextBlockFinalResults1PlayerScore.Text = Leaderboard.ElementAt(RowCount).Value
             If Controller.Preferences.PlayerImagesFinalResults And PLayerImageList.ContainsKey(Leaderboard.ElementAt(RowCount).Key) Then
                 ImageFinalResults1Image2.Source = Controller.LoadImageIntoCache(PLayerImageList(Leaderboard.ElementAt(RowCount).Key), 300)
-            Else
-                ' In the top five view the winner's photo column is collapsed here as soon as the
-                ' winner has no photo or the preference is off.
+            ElseIf Leaderboard.Count < 2 OrElse Leaderboard.ElementAt(0).Value <> Leaderboard.ElementAt(1).Value Then
+                ' Without a tie, the winner's photo column is collapsed here as soon as the
+                ' winner has no photo or the preference is off; on a tie the draw step decides.
                 ColumnDefinitionFinalResults1Image2.Width = New GridLength(0)
             End If
             If NoLogosExist And PlayerHasTeam(Leaderboard.ElementAt(RowCount).Key) Then
