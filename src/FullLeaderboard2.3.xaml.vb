@@ -89,6 +89,7 @@ Partial Public Class FullLeaderboard2
                 End If
 
                 TextBlockFullLeaderboardDescTotalPlayer.Text = CurrentLeaderboard.Count
+            End If
 
 
                 ' Each row is blanked before filling. When fewer than ten players remain, the
@@ -356,7 +357,6 @@ Partial Public Class FullLeaderboard2
                         End If
                     End If
                 End If
-            End If
 
         Catch ex As Exception
             ' Any failure is logged and shown. The method then returns with whatever labels and
