@@ -25,8 +25,8 @@ Partial Public Class FullLeaderboard2
                 HyperlinkFullLeaderboardPrevious.IsEnabled = False
             End If
 
-            ' With no entries, the range texts stay empty and the ten rows are not touched by this
-            ' block, so they keep whatever they showed before.
+            ' With no entries, the range texts stay empty, and the ten rows below are still blanked
+            ' so they do not keep whatever they showed before.
             If Leaderboard.Count > 0 Then
                 ' Integer values are assigned to Text by implicit conversion, which compiles only
                 ' with Option Strict Off.
@@ -40,8 +40,9 @@ Partial Public Class FullLeaderboard2
 
                 End If
                 TextBlockFullLeaderboardDescTotalPlayer.Text = Leaderboard.Count
+            End If
 
-                ' CurrentItem holds the rank most recently shown without "=", so every tied row
+                ' CurrentItem holds the shared rank of the current run of equal totals, so every tied row
                 ' below it repeats that number. For example, three equal totals starting at
                 ' position 4 show "4", "=4", "=4".
                 Dim CurrentItem As Integer = 1
@@ -55,13 +56,19 @@ Partial Public Class FullLeaderboard2
                 TextBlockFullLeaderboardPlayerTotal0.Text = ""
                 TextBlockFullLeaderboardTeamName0.Text = ""
                 ImageFullLeaderboardClubLogo0.Source = Nothing
-                ' Row 0 is never compared with the entry before StartingIndex, so on a later page
-                ' it always shows a plain rank, even when its total equals the last row of the
-                ' previous page. This row also sets CurrentItem to StartingIndex + 1 for this
-                ' page.
+                ' Row 0 is compared with the entries before StartingIndex, so on a later page it
+                ' shows the shared rank with "=" when its total equals the last row of the
+                ' previous page. This row also sets CurrentItem to that rank for this page.
                 If Leaderboard.Count - 1 >= (StartingIndex) Then
                     CurrentItem = StartingIndex + 1
-                    TextBlockFullLeaderboardPlayerOrder0.Text = CurrentItem
+                    Do While CurrentItem > 1 AndAlso Leaderboard.ElementAt(CurrentItem - 2).Value = Leaderboard.ElementAt(StartingIndex).Value
+                        CurrentItem -= 1
+                    Loop
+                    If CurrentItem = StartingIndex + 1 Then
+                        TextBlockFullLeaderboardPlayerOrder0.Text = CurrentItem
+                    Else
+                        TextBlockFullLeaderboardPlayerOrder0.Text = "=" & CurrentItem
+                    End If
                     TextBlockFullLeaderboardPlayerName0.Text = Leaderboard.ElementAt(StartingIndex).Key
                     TextBlockFullLeaderboardPlayerTotal0.Text = Leaderboard.ElementAt(StartingIndex).Value
                     ' And does not short-circuit, so ContainsKey runs even when ShowTeamNames is
@@ -309,8 +316,6 @@ Partial Public Class FullLeaderboard2
                     End If
 
                 End If
-
-            End If
 
         Catch ex As Exception
             ' Any failure is logged and reported to the user, and the method then returns
