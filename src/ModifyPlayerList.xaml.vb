@@ -289,8 +289,9 @@ Partial Public Class ModifyPlayerList
                     Me.RegisterName(imagePlayerStatus.Name, imagePlayerStatus)
 
                     TeamComboBoxControls.Add(comboBoxTeamName)
-                    ' Added so Edit Teams can disable Rename during team editing.
+                    ' Added so Edit Teams can disable Rename and Eligible during team editing.
                     ActionButtonControls.Add(buttonRename)
+                    ActionButtonControls.Add(buttonEligibleIneligible)
                     count = count + 1
                 Next
             Else
@@ -399,6 +400,8 @@ Partial Public Class ModifyPlayerList
                 Dim radioCurrentVoteArchive As New RadioButton
                 Dim comboboxVoteArchives As New ComboBox
                 ImportSelectedArchiveName = ""
+                ImportSelectedCurrentVoteFileName = ""
+                ImportSelectedArchivedVoteFileName = ""
                 If Directory.Exists(Controller.Preferences().ProjectFolderVoteArchives) Then
                     Dim archivalGroups As New List(Of String)
                     archivalGroups = Directory.GetDirectories(Controller.Preferences().ProjectFolderVoteArchives).ToList
@@ -937,8 +940,8 @@ Partial Public Class ModifyPlayerList
             For Each teamName As ComboBox In TeamComboBoxControls
                 teamName.IsEnabled = True
             Next
-            ' Rename and Delete both end in UpdatePlayerList, which would discard unsaved team
-            ' text, so they are disabled while editing.
+            ' Rename, Delete and Eligible all end in UpdatePlayerList, which would discard unsaved
+            ' team text, so they are disabled while editing.
             For Each actionButton As Button In ActionButtonControls
                 actionButton.IsEnabled = False
             Next
