@@ -1277,7 +1277,7 @@ Public Class Preferences
                     End If
                     If PrefPascalCase.ContainsKey("FinalResultsPlayersToShow") Then
                         Dim FRPTSvalidation As Boolean = False
-                        If IsNumeric(PrefPascalCase.Item("FinalResultsPlayersToShow")) And PrefPascalCase.Item("FinalResultsPlayersToShow") = -1 Or PrefPascalCase.Item("FinalResultsPlayersToShow") = 0 Or PrefPascalCase.Item("FinalResultsPlayersToShow") = 1 Or PrefPascalCase.Item("FinalResultsPlayersToShow") = 2 Or PrefPascalCase.Item("FinalResultsPlayersToShow") = 3 Or PrefPascalCase.Item("FinalResultsPlayersToShow") = 5 Then FRPTSvalidation = True
+                        If IsNumeric(PrefPascalCase.Item("FinalResultsPlayersToShow")) AndAlso (PrefPascalCase.Item("FinalResultsPlayersToShow") = -1 Or PrefPascalCase.Item("FinalResultsPlayersToShow") = 0 Or PrefPascalCase.Item("FinalResultsPlayersToShow") = 1 Or PrefPascalCase.Item("FinalResultsPlayersToShow") = 2 Or PrefPascalCase.Item("FinalResultsPlayersToShow") = 3 Or PrefPascalCase.Item("FinalResultsPlayersToShow") = 5) Then FRPTSvalidation = True
                         If FRPTSvalidation = True Then
                             PrefFinalResultsPlayersToShow = PrefPascalCase.Item("FinalResultsPlayersToShow")
                         End If
