@@ -134,6 +134,7 @@ Partial Public Class PreferencesDialog
             CheckBoxAutoRunPauseOnNextPresentation.Foreground = New SolidColorBrush(whiteSmoke)
             TextBlockAutoRunIntervalTip.Foreground = New SolidColorBrush(whiteSmoke)
             TextBlockAutoRunInterval.Foreground = New SolidColorBrush(whiteSmoke)
+            TextBlockHeadingPresenterControls.Foreground = New SolidColorBrush(whiteSmoke)
             CheckBoxPresenterControlsShowVotePreviews.Foreground = New SolidColorBrush(whiteSmoke)
 
         End If
