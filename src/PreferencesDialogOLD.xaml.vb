@@ -279,6 +279,7 @@ Public Class PreferencesDialogOLD
         ' Values above 0 mean the option is on; the round panel is collapsed only in the off case.
         If (Controller.Preferences().AutoHideTotalsRound > 0) Then
             CheckBoxAutoHideTotals.IsChecked = True
+            WrapPanelAutoHideTotalsRound.Visibility = Visibility.Visible
             TextBoxAutoHideTotalsRound.Text = Controller.Preferences().AutoHideTotalsRound
         Else
             CheckBoxAutoHideTotals.IsChecked = False
@@ -427,10 +428,10 @@ Public Class PreferencesDialogOLD
         ' ColorTranslator.FromHtml.
         Dim colorDialog = New System.Windows.Forms.ColorDialog With {
             .FullOpen = True,
-            .Color = System.Drawing.ColorTranslator.FromHtml(TextBoxBackgroundColour1.Text)
+            .Color = ColourFromText(TextBoxBackgroundColour1.Text)
         }
-        ' The dialog result is not checked. On Cancel, Color keeps the value seeded from the text
-        ' box, so the same colour is written back.
+        ' The dialog result is not checked. On Cancel, Color keeps the seeded value, so that
+        ' colour is written back.
         colorDialog.ShowDialog()
         Dim argb = colorDialog.Color.ToArgb().ToString("X")
         TextBoxBackgroundColour1.Text = "#" & argb.Substring(2)
@@ -439,12 +440,21 @@ Public Class PreferencesDialogOLD
     Private Sub RectangleBackgroundColor2_MouseLeftButtonUp(sender As Object, e As MouseButtonEventArgs) Handles RectangleBackgroundColour2.MouseLeftButtonUp
         Dim colorDialog = New System.Windows.Forms.ColorDialog With {
             .FullOpen = True,
-            .Color = System.Drawing.ColorTranslator.FromHtml(TextBoxBackgroundColour2.Text)
+            .Color = ColourFromText(TextBoxBackgroundColour2.Text)
         }
         colorDialog.ShowDialog()
         Dim argb = colorDialog.Color.ToArgb().ToString("X")
         TextBoxBackgroundColour2.Text = "#" & argb.Substring(2)
     End Sub
+
+    ' Text that ColorTranslator.FromHtml cannot read seeds the dialog with white, as the swatch shows.
+    Private Function ColourFromText(text As String) As System.Drawing.Color
+        Try
+            Return System.Drawing.ColorTranslator.FromHtml(text)
+        Catch ex As Exception
+            Return System.Drawing.Color.White
+        End Try
+    End Function
 
     Private Sub HyperlinkColorTest_MouseEnter(sender As Object, e As System.Windows.Input.MouseEventArgs) Handles HyperlinkColorTest.MouseEnter
 
