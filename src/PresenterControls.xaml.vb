@@ -117,7 +117,7 @@ Public Class PresenterControls
             AddHandler LinkedPresentation.AutoRunToggled, AddressOf UpdateAutoRunSetting 'When the presentation's autorun changes
             AddHandler LinkedPresentation.CarouselToggled, AddressOf UpdateCarouselSetting 'When the presentation's carousel changes
             ' Both this handler and ActivePresentationClosed run when the presentation closes.
-            AddHandler LinkedPresentation.Closed, AddressOf UnlinkPresentation 'When the active presentation is closed
+            AddHandler LinkedPresentation.Closed, AddressOf LinkedPresentationClosed 'When the active presentation is closed
             AddHandler LinkedPresentation.NewScheduledPresentationLoaded, AddressOf UpdatePresentationSettings 'To get the number of rounds in the schedule
             AddHandler LinkedPresentation.HiddenSlideContentShown, AddressOf ShowHiddenSlideContent 'For showing hidden slide content
 
@@ -473,6 +473,7 @@ Public Class PresenterControls
                     ContentControlCustomSlideSample.Content = CurrentCustomSlideObject
                 Else
                     WrapPanelCustomSlideVideoControls.Visibility = Visibility.Visible
+                    DetachCustomSlideVideoHandlers()
                     AddHandler LinkedPresentation.CurrentCustomSlideObject.VideoPlayerObject.VideoPlaying, AddressOf UpdateCustomSlideVideoControls 'For when a video starts playing
                     AddHandler LinkedPresentation.CurrentCustomSlideObject.VideoPlayerObject.VideoPaused, AddressOf UpdateCustomSlideVideoControls 'For when a video starts pauses
                     AddHandler LinkedPresentation.CurrentCustomSlideObject.VideoPlayerObject.VideoEnded, AddressOf UpdateCustomSlideVideoControls 'For when a video ends
@@ -979,6 +980,8 @@ Public Class PresenterControls
                 ' teardown, such as UpdateCustomSlideVideoControls via ClearVoteData, then return
                 ' early instead of reading the placeholder.
                 LinkedPresentationActive = False
+                DetachCustomSlideVideoHandlers()
+                RemoveHandler LinkedPresentation.Closed, AddressOf LinkedPresentationClosed
                 ' Swapping in an empty placeholder means LinkedPresentation still refers to an
                 ' object after unlinking. The flag above decides whether it is used.
                 LinkedPresentation = New VoteCount(New List(Of Dictionary(Of String, String)))
@@ -1032,5 +1035,19 @@ Public Class PresenterControls
 
     Private Sub EnableKeyPress()
         TimerDisableKeyPress.Stop()
+    End Sub
+
+    Private Sub LinkedPresentationClosed(sender As Object, e As EventArgs)
+        UnlinkPresentation()
+    End Sub
+
+    Private Sub DetachCustomSlideVideoHandlers()
+        If LinkedPresentation.CustomSlideActive = True AndAlso LinkedPresentation.CurrentCustomSlideObject.HasVideo = True Then
+            RemoveHandler LinkedPresentation.CurrentCustomSlideObject.VideoPlayerObject.VideoPlaying, AddressOf UpdateCustomSlideVideoControls
+            RemoveHandler LinkedPresentation.CurrentCustomSlideObject.VideoPlayerObject.VideoPaused, AddressOf UpdateCustomSlideVideoControls
+            RemoveHandler LinkedPresentation.CurrentCustomSlideObject.VideoPlayerObject.VideoEnded, AddressOf UpdateCustomSlideVideoControls
+            RemoveHandler LinkedPresentation.CurrentCustomSlideObject.VideoPlayerObject.VideoLoaded, AddressOf UpdateCustomSlideVideoControls
+            RemoveHandler LinkedPresentation.CurrentCustomSlideObject.VideoPlayerObject.VideoFailed, AddressOf UpdateCustomSlideVideoControls
+        End If
     End Sub
 End Class
