@@ -148,6 +148,7 @@ Public Class RestoreBackup
             End If
             If RestoreFile = True Then
                 'Restore Files
+                Dim RestoreFailed As Boolean = False
                 For Each NewFile In SelectedBackupVoteFiles
                     ' Each file has its own Try, so a failed copy is logged and shown and the loop
                     ' carries on with the next file.
@@ -164,11 +165,12 @@ Public Class RestoreBackup
                             System.IO.File.Copy(Source.Replace(".csv", Controller.Preferences.PlayerTeamsFileAddition & ".csv"), Target.Replace(".csv", Controller.Preferences.PlayerTeamsFileAddition & ".csv"), True)
                         End If
                     Catch ex As Exception
+                        RestoreFailed = True
                         Controller.LogEvent("RestoreBackup - Restoring", ex)
                         MessageBox.Show("Error: " & ex.Message, "Error")
                     End Try
                 Next
-                MessageBox.Show("The backup has been successfully restored and can now be accessed from within the program.", "Backup Restored")
+                If Not RestoreFailed Then MessageBox.Show("The backup has been successfully restored and can now be accessed from within the program.", "Backup Restored")
             Else
                 'Restore Cancelled
                 MessageBox.Show("No files have been affected", "Restore Cancelled")
