@@ -23,10 +23,12 @@ Public Class Tutorial
         If Not String.IsNullOrWhiteSpace(TutorialSection) Then
 
             UpdateTutorialContent(TutorialSection)
-            ' This assignment runs after UpdateTutorialContent, so it replaces whatever that
-            ' method stored, including the "" it leaves for an unknown name.
-            CurrentTutorialSectionName = TutorialSection
-            TextBlockNoSection.Visibility = Windows.Visibility.Collapsed
+            ' This runs after UpdateTutorialContent and only when it recognised the name, so the
+            ' "" it leaves for an unknown name is kept.
+            If CurrentTutorialSectionName <> "" Then
+                CurrentTutorialSectionName = TutorialSection
+                TextBlockNoSection.Visibility = Windows.Visibility.Collapsed
+            End If
 
         End If
 
