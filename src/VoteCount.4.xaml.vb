@@ -4,6 +4,12 @@ Imports System.Windows.Media
 Partial Public Class VoteCount
     Inherits Window
 
+    ' The video that autorun is waiting on, the handler attached to it, and the autorun mode to
+    ' resume in when it ends.
+    Private VideoEndMediaElement As MediaElement
+    Private VideoEndCarousel As Boolean
+    Private VideoEndHandler As RoutedEventHandler = AddressOf RestartAutoRunAfterVideoEnd
+
     Private Function ConvertHexCodeToColor(ByVal ColorCode As String) As Color
         ' ColorConverter also accepts named colours as well as hex codes. A string it cannot parse
         ' throws.
@@ -87,7 +93,12 @@ Partial Public Class VoteCount
                 ' usual.
                 If CurrentCustomSlideObject.VideoPlayerObject.MediaEnded = False Then
                     AutoRunContinue = False
-                    AddHandler CurrentCustomSlideObject.VideoPlayerObject.MediaElementVideo.MediaEnded, AddressOf RestartAutoRunAfterVideoEnd
+                    If VideoEndMediaElement IsNot Nothing Then
+                        RemoveHandler VideoEndMediaElement.MediaEnded, VideoEndHandler
+                    End If
+                    VideoEndMediaElement = CurrentCustomSlideObject.VideoPlayerObject.MediaElementVideo
+                    VideoEndCarousel = AutoRunCarousel
+                    AddHandler VideoEndMediaElement.MediaEnded, VideoEndHandler
                 End If
             End If
         End If
@@ -109,8 +120,14 @@ Partial Public Class VoteCount
 
     Private Sub RestartAutoRunAfterVideoEnd()
         ' This skips the first interval, so the next slide follows as soon as the video ends.
-        ' IsCarousel is left False, so AutoRunToggled is raised rather than CarouselToggled.
-        EnableAutoRun(True)
+        ' The carousel mode in use when autorun paused for the video is kept.
+        Dim EndedMediaElement As MediaElement = VideoEndMediaElement
+        If EndedMediaElement Is Nothing Then Return
+        RemoveHandler EndedMediaElement.MediaEnded, VideoEndHandler
+        VideoEndMediaElement = Nothing
+        If CustomSlideActive = True AndAlso CurrentCustomSlideObject.VideoPlayerObject.MediaElementVideo Is EndedMediaElement Then
+            EnableAutoRun(True, VideoEndCarousel)
+        End If
     End Sub
 
     Public Sub ToggleVoteTotalsVisibility(Optional ByVal OverwriteState As String = "")
