@@ -433,6 +433,7 @@ Partial Public Class VoteCountAnyRatio
                     ViewboxMatchHeading.Visibility = Windows.Visibility.Hidden
                 Else
                     GridMatchMarkers.Visibility = Windows.Visibility.Visible
+                    ViewboxMatchHeading.Visibility = Windows.Visibility.Visible
                 End If
 
 
@@ -791,6 +792,12 @@ Partial Public Class VoteCountAnyRatio
                         ImageLeaderboardPlayerPicture3.Visibility = Windows.Visibility.Collapsed
                         ImageLeaderboardPlayerPicture4.Visibility = Windows.Visibility.Collapsed
                         ImageLeaderboardPlayerPicture5.Visibility = Windows.Visibility.Collapsed
+                    Else
+                        ImageLeaderboardPlayerPicture1.Visibility = Windows.Visibility.Visible
+                        ImageLeaderboardPlayerPicture2.Visibility = Windows.Visibility.Visible
+                        ImageLeaderboardPlayerPicture3.Visibility = Windows.Visibility.Visible
+                        ImageLeaderboardPlayerPicture4.Visibility = Windows.Visibility.Visible
+                        ImageLeaderboardPlayerPicture5.Visibility = Windows.Visibility.Visible
                     End If
 
                     ' Reset Round Textbox
