@@ -37,8 +37,24 @@ Partial Public Class VoteCountAnyRatio
     Inherits System.Windows.Window
 
 #Region "Carousel, AutoRun & Background Image/Video"
+    Private AutoRunVideoElement As MediaElement = Nothing
+    Private AutoRunVideoCarousel As Boolean = False
+
+    Private Sub StopWaitingForVideoEnd()
+        If AutoRunVideoElement IsNot Nothing Then
+            RemoveHandler AutoRunVideoElement.MediaEnded, AddressOf AutoRunVideoEnded
+            AutoRunVideoElement = Nothing
+        End If
+    End Sub
+
+    Private Sub AutoRunVideoEnded(sender As Object, e As RoutedEventArgs)
+        StopWaitingForVideoEnd()
+        RestartAutoRunAfterVideoEnd()
+    End Sub
+
     Public Sub EnableAutoRun(SkipFirstInterval As Boolean, Optional IsCarousel As Boolean = False)
 
+        StopWaitingForVideoEnd()
         Me.AutoRunCarousel = IsCarousel
 
         ' The timer is stopped before the interval is changed, so no earlier tick fires while
@@ -63,6 +79,7 @@ Partial Public Class VoteCountAnyRatio
     Public Sub DisableAutoRun()
         ' The carousel flag is read before it is cleared, so the matching event, carousel or
         ' auto-run, is raised.
+        StopWaitingForVideoEnd()
         Dim CarouselActive As Boolean = False
         If Me.AutoRunCarousel = True Then
             CarouselActive = True
@@ -87,6 +104,7 @@ Partial Public Class VoteCountAnyRatio
         Me.CalledByButton = False
 
         Dim nextSlide As Boolean = True
+        Dim videoToWaitFor As MediaElement = Nothing
         ' The slide is advanced first, so the pause checks below apply to the slide just reached,
         ' not to the one being left.
         ButtonContinuePresentation.RaiseEvent(New RoutedEventArgs(ButtonBase.ClickEvent))
@@ -106,7 +124,7 @@ Partial Public Class VoteCountAnyRatio
                     ' mid-video.
                     If CurrentCustomSlideObject.VideoPlayerObject.MediaEnded = False Then
                         nextSlide = False
-                        AddHandler CurrentCustomSlideObject.VideoPlayerObject.MediaElementVideo.MediaEnded, AddressOf RestartAutoRunAfterVideoEnd
+                        videoToWaitFor = CurrentCustomSlideObject.VideoPlayerObject.MediaElementVideo
                     End If
                 End If
             End If
@@ -117,14 +135,21 @@ Partial Public Class VoteCountAnyRatio
         If nextSlide = True And Me.AutoRunActive = True Then
             TimerAutoRun.Start()
         Else
+            Dim resumeAfterVideo As Boolean = videoToWaitFor IsNot Nothing And Me.AutoRunActive = True
+            Dim wasCarousel As Boolean = Me.AutoRunCarousel
             DisableAutoRun()
+            If resumeAfterVideo = True Then
+                AutoRunVideoCarousel = wasCarousel
+                AutoRunVideoElement = videoToWaitFor
+                AddHandler AutoRunVideoElement.MediaEnded, AddressOf AutoRunVideoEnded
+            End If
         End If
         Me.CalledByAutoRun = False
         Me.CalledByButton = True
     End Sub
     Private Sub RestartAutoRunAfterVideoEnd()
         ' Restarts with no first wait, so the slide advances as soon as the video finishes.
-        EnableAutoRun(True)
+        EnableAutoRun(True, AutoRunVideoCarousel)
     End Sub
 #End Region
 
@@ -309,8 +334,8 @@ Partial Public Class VoteCountAnyRatio
     End Sub
 
     Public Sub ToggleTop5LeaderboardVisibility(Optional OverwriteState As String = "")
-        ' As with the totals, "Show" forces showing and any other value flips the current state.
-        If Top5LeaderboardHidden = True Or OverwriteState = "Show" Then
+        ' "Show" forces showing, "Hide" forces hiding, and any other value flips the current state.
+        If (Top5LeaderboardHidden = True And OverwriteState <> "Hide") Or OverwriteState = "Show" Then
             ' The sponsor image takes over the leaderboard's column while the leaderboard is
             ' collapsed, and gives it back before the leaderboard shows.
             Grid.SetColumnSpan(BorderSponsorImageWrapper, 1)
