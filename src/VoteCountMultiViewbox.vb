@@ -375,6 +375,7 @@ Partial Public Class VoteCountMultiViewbox
         Catch ex As Exception
             Controller.LogEvent("VoteCount - ButtonContinuePresentation", ex)
             MessageBox.Show("Error: " + ex.Message, "Error")
+            ButtonContinuePresentation.IsEnabled = True
         End Try
     End Sub
 
