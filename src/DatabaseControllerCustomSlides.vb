@@ -806,6 +806,8 @@ Public Class DatabaseControllerCustomSlides
 				Next
 				ReturnItems.Add(Item)
 			Loop
+			RecordSet.Close()
+			DBCmd.Dispose()
 			DBCon.Close()
 			Return ReturnItems
 		Catch ex As Exception
@@ -836,6 +838,7 @@ Public Class DatabaseControllerCustomSlides
 			If QueryResult > 0 Then
 				QueryResult = DBCon.LastInsertRowId
 			End If
+			DBCmd.Dispose()
 			DBCon.Close()
 			Return QueryResult
 		Catch ex As Exception
@@ -867,6 +870,7 @@ Public Class DatabaseControllerCustomSlides
 				Iterator += 1
 			Next
 			QueryResult = DBCmd.ExecuteNonQuery()
+			DBCmd.Dispose()
 			DBCon.Close()
 			Return QueryResult
 		Catch ex As Exception
