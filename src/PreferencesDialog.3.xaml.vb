@@ -183,13 +183,13 @@ Partial Public Class PreferencesDialog
     End Sub
 
     ''' <summary>
-    ''' Opens the colour picker on the current colour, then writes the chosen colour back as
-    ''' "#RRGGBB". The TextChanged handler then refreshes the preview.
+    ''' Opens the colour picker on the colour the preview shows, then writes the chosen colour back
+    ''' as "#RRGGBB". The TextChanged handler then refreshes the preview.
     ''' </summary>
     Private Sub RectangleBackgroundColor1_MouseLeftButtonUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles RectangleBackgroundColour1.MouseLeftButtonUp
         Dim ColorDialogControl As New Forms.ColorDialog With {
             .FullOpen = True,
-            .Color = System.Drawing.ColorTranslator.FromHtml(TextBoxBackgroundColour1.Text)
+            .Color = System.Drawing.ColorTranslator.FromHtml(If(Regex.IsMatch(TextBoxBackgroundColour1.Text, "#[0-9a-fA-F]{6}") And TextBoxBackgroundColour1.Text.Length = 7, TextBoxBackgroundColour1.Text, "#ffffff"))
         }
         ' The dialog result is not checked. On Cancel, Color keeps its starting value, so the box
         ' is rewritten with that same colour in upper-case hex.
@@ -207,7 +207,7 @@ Partial Public Class PreferencesDialog
     Private Sub RectangleBackgroundColor2_MouseLeftButtonUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles RectangleBackgroundColour2.MouseLeftButtonUp
         Dim ColorDialogControl As New Forms.ColorDialog With {
             .FullOpen = True,
-            .Color = System.Drawing.ColorTranslator.FromHtml(TextBoxBackgroundColour2.Text)
+            .Color = System.Drawing.ColorTranslator.FromHtml(If(Regex.IsMatch(TextBoxBackgroundColour2.Text, "#[0-9a-fA-F]{6}") And TextBoxBackgroundColour2.Text.Length = 7, TextBoxBackgroundColour2.Text, "#ffffff"))
         }
         ColorDialogControl.ShowDialog()
         Dim HexString = ColorDialogControl.Color.ToArgb().ToString("X")
