@@ -556,6 +556,7 @@ Public Class PreferencesDialogOLD
             CheckBoxAutoRunPauseOnNextPresentation.Foreground = New SolidColorBrush(textColorWhite)
             TextBlockAutoRunIntervalTip.Foreground = New SolidColorBrush(textColorWhite)
             TextBlockAutoRunInterval.Foreground = New SolidColorBrush(textColorWhite)
+            TextBlockHeadingPresenterControls.Foreground = New SolidColorBrush(textColorWhite)
             CheckBoxPresenterControlsShowVotePreviews.Foreground = New SolidColorBrush(textColorWhite)
         End If
 
