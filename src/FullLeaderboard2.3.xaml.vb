@@ -100,11 +100,18 @@ Partial Public Class FullLeaderboard2
                 TextBlockFullLeaderboardTeamName0.Text = ""
                 ImageFullLeaderboardClubLogo0.Source = Nothing
                 If CurrentLeaderboard.Count - 1 >= StartingIndex Then
-                    ' The first row of a page always takes its plain position and resets
-                    ' CurrentRank, so it never shows "=" even when its total equals the last row
-                    ' of the previous page.
+                    ' The first row of a page is compared with the rows before StartingIndex,
+                    ' so it shows the shared rank with "=" when its total equals the last row of
+                    ' the previous page, and sets CurrentRank to that rank.
                     CurrentRank = StartingIndex + 1
-                    TextBlockFullLeaderboardPlayerOrder0.Text = StartingIndex + 1
+                    Do While CurrentRank > 1 AndAlso CurrentLeaderboard.ElementAt(CurrentRank - 2).Value = CurrentLeaderboard.ElementAt(StartingIndex).Value
+                        CurrentRank -= 1
+                    Loop
+                    If CurrentRank = StartingIndex + 1 Then
+                        TextBlockFullLeaderboardPlayerOrder0.Text = CurrentRank
+                    Else
+                        TextBlockFullLeaderboardPlayerOrder0.Text = "=" & CurrentRank
+                    End If
                     TextBlockFullLeaderboardPlayerName0.Text = CurrentLeaderboard.ElementAt(StartingIndex).Key
                     ' The Double total is converted to text implicitly, so its number format
                     ' follows the current culture.
