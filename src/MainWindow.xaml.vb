@@ -502,6 +502,7 @@ Partial Public Class VoteCountAnyRatio
         Catch ex As Exception
             Controller.LogEvent("VoteCount - ButtonContinuePresentation", ex)
             MessageBox.Show("Error: " & ex.Message, "Error")
+            ButtonContinuePresentation.IsEnabled = True
         End Try
 
     End Sub

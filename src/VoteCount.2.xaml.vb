@@ -332,6 +332,7 @@ Partial Public Class VoteCount
         Catch ex As Exception
             Controller.LogEvent("VoteCount - ButtonContinuePresentation", ex)
             MessageBox.Show("Error: " & ex.Message, "Error")
+            ButtonContinuePresentation.IsEnabled = True
         End Try
     End Sub
     Private Sub ButtonFinalResultsPrevious_Click(sender As Object, e As RoutedEventArgs) Handles ButtonFinalResultsPrevious.Click
