@@ -15,6 +15,11 @@ Imports System.Data.SQLite
 Partial Public Class VoteCountMultiViewbox
     Inherits System.Windows.Window
 
+    ' The video that autorun is waiting on, the handler attached to it, and the autorun mode to
+    ' resume in when it ends.
+    Private VideoEndMediaElement As MediaElement
+    Private VideoEndCarousel As Boolean
+    Private VideoEndHandler As RoutedEventHandler = AddressOf RestartAutoRunAfterVideoEnd
 
 #Region "Automatic Presentation Running (AutoRun)"
     Public Sub EnableAutoRun(SkipFirstInterval As Boolean, Optional IsCarousel As Boolean = False)
@@ -93,8 +98,12 @@ Partial Public Class VoteCountMultiViewbox
                 ' already ended lets the timer run on.
                 If CurrentCustomSlideObject.VideoPlayerObject.MediaEnded = False Then       'If the next slide is a video, pause the timer and set for when the video ends to start the timer again
                     AllowTimerStart = False
-                    ' A handler is added on every pass that finds the video unfinished.
-                    AddHandler CurrentCustomSlideObject.VideoPlayerObject.MediaElementVideo.MediaEnded, AddressOf RestartAutoRunAfterVideoEnd
+                    If VideoEndMediaElement IsNot Nothing Then
+                        RemoveHandler VideoEndMediaElement.MediaEnded, VideoEndHandler
+                    End If
+                    VideoEndMediaElement = CurrentCustomSlideObject.VideoPlayerObject.MediaElementVideo
+                    VideoEndCarousel = AutoRunCarousel
+                    AddHandler VideoEndMediaElement.MediaEnded, VideoEndHandler
                 End If
             End If
         End If
@@ -114,9 +123,15 @@ Partial Public Class VoteCountMultiViewbox
     End Sub
 
     Private Sub RestartAutoRunAfterVideoEnd()
-        ' This restarts as a live-match AutoRun (IsCarousel False), skipping the wait so the slide
+        ' This restarts in the autorun mode in use when it paused, skipping the wait so the slide
         ' advances as soon as the video ends.
-        EnableAutoRun(True)                                                         'Called when the current slide being shown is a video which stops the carousel, this re-starts the timer when the video ends
+        Dim EndedMediaElement As MediaElement = VideoEndMediaElement
+        If EndedMediaElement Is Nothing Then Return
+        RemoveHandler EndedMediaElement.MediaEnded, VideoEndHandler
+        VideoEndMediaElement = Nothing
+        If CustomSlideActive = True AndAlso CurrentCustomSlideObject.VideoPlayerObject.MediaElementVideo Is EndedMediaElement Then
+            EnableAutoRun(True, VideoEndCarousel)                                   'Called when the current slide being shown is a video which stops the carousel, this re-starts the timer when the video ends
+        End If
     End Sub
 #End Region
 
@@ -304,9 +319,9 @@ Partial Public Class VoteCountMultiViewbox
     End Sub
 
     Public Sub ToggleTop5LeaderboardVisibility(Optional OverwriteState As String = "")
-        ' When already hidden this branch runs whatever OverwriteState is, so "Hide" on a hidden
-        ' leaderboard shows it.
-        If Top5LeaderboardHidden = True Or OverwriteState = "Show" Then
+        ' "Show" forces showing, "Hide" keeps a hidden leaderboard hidden, and any other value
+        ' flips the current state.
+        If (Top5LeaderboardHidden = True And OverwriteState <> "Hide") Or OverwriteState = "Show" Then
             ' With the leaderboard shown the sponsor image takes one column. When the leaderboard
             ' is collapsed it spans both columns.
             Grid.SetColumnSpan(BorderSponsorImageWrapper, 1)            'If hidden show
