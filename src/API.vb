@@ -143,6 +143,7 @@ Public Class API
             If String.IsNullOrWhiteSpace(contacts) = False Then
                 Dim newContact As AuthUser = Newtonsoft.Json.JsonConvert.DeserializeObject(Of AuthUser)(contacts)
 
+                result = newContact
             End If
         Catch ex As Exception
             MessageBox.Show(ex.Message)

@@ -261,11 +261,11 @@ Public Class FinalResults
         Else
             ' Not fullsceen
             ' TITLE.  If hide title go height zero, else 0.15 
+            RowDefinitionButtons.Height = New GridLength(50)
             If slide.Item("HideTitle") Then
                 RowDefinitionPresentationTitle.Height = New GridLength(0)
             Else
                 RowDefinitionPresentationTitle.Height = New GridLength(0.15, GridUnitType.Star) ' 15% of the screen
-                RowDefinitionButtons.Height = New GridLength(50)
             End If
         End If
 

@@ -198,14 +198,13 @@ Public Class FinalResultsAnyRatio
             RowDefinitionPresentationTitle.Height = New GridLength(0)
             RowDefinitionButtons.Height = New GridLength(0)
         Else
-            ' Only the title row is collapsed here. The buttons row keeps whatever height the
-            ' previous slide left.
+            ' Only the title row is collapsed here; the buttons row comes back after a full-screen slide.
+            RowDefinitionButtons.Height = New GridLength(50)
             If slide("HideTitle") Then
                 'Hide the top bit
                 RowDefinitionPresentationTitle.Height = New GridLength(0)
             Else
                 RowDefinitionPresentationTitle.Height = New GridLength(0.15, GridUnitType.Star)
-                RowDefinitionButtons.Height = New GridLength(50)
 
             End If
         End If

@@ -93,11 +93,11 @@ Public Class VoteClass
                 Else
                     ' The player file sits beside the vote file with the preference text inserted
                     ' before the extension. With an addition of "_Players", "C:\Votes\Season.csv"
-                    ' becomes "C:\Votes\Season_Players.csv". Every ".csv" in the path is replaced,
-                    ' not only the last one.
-                    If System.IO.File.Exists(VoteFileLocation.Replace(".csv", Controller.Preferences.PlayerTeamsFileAddition & ".csv")) Then
+                    ' becomes "C:\Votes\Season_Players.csv". Only the extension is replaced, whatever
+                    ' its case.
+                    If System.IO.File.Exists(System.IO.Path.ChangeExtension(VoteFileLocation, Nothing) & Controller.Preferences.PlayerTeamsFileAddition & ".csv") Then
                         ManagePlayers = True
-                        PlayerContent = System.IO.File.ReadAllLines(VoteFileLocation.Replace(".csv", Controller.Preferences.PlayerTeamsFileAddition & ".csv"))
+                        PlayerContent = System.IO.File.ReadAllLines(System.IO.Path.ChangeExtension(VoteFileLocation, Nothing) & Controller.Preferences.PlayerTeamsFileAddition & ".csv")
                     End If
                 End If
                 If ManagePlayers Then
@@ -248,6 +248,7 @@ Public Class VoteClass
                                         If splitSave(VoteCount + 1) = "" Then
                                             playerSubMsg &= "Line " & intCount & ": " & VoteCount & " Vote Not Entered" & Environment.NewLine
                                         ElseIf Not IsNumeric(splitSave(VoteCount + 2)) Then
+                                            isPlayer = True
                                             playerSubMsg &= "Line " & intCount & ": Vote amount is not numeric" & Environment.NewLine
                                         Else
                                             isPlayer = True
@@ -273,8 +274,8 @@ Public Class VoteClass
                             'If normal slides not subslides then display error to user that the save failed
                             If isPlayer And playerSubMsg <> "" Then
                                 ' Pair messages block the load only when at least one pair in the
-                                ' row was good, or when the pair count was odd. A row where every
-                                ' pair failed is kept with no error shown.
+                                ' row names a player, or when the pair count was odd. A row where
+                                ' every pair lacks a player name is kept with no error shown.
                                 blnValidate = False
                                 ErrorMessages = ErrorMessages & playerSubMsg
                             End If
